@@ -43,7 +43,7 @@ Public Class clsFluke
                 moRs232.PortName = PortName
                 moRs232.BaudRate = Baudrate
                 moRs232.DataBits = 8
-                moRs232.Parity = Parity.None
+                moRs232.Parity = IO.Ports.Parity.None
                 moRs232.StopBits = StopBits.One
                 moRs232.ReadTimeout = 200
                 moRs232.WriteTimeout = 200

@@ -199,7 +199,7 @@ Public Class clsIncon
         Result = WSMBS1.Open
 
         ' ComPortOpen follows the Open result only. No device request is made here.
-        If Result <> WSMBS.Result.Result_OK Then
+        If Result <> WSMBS.Result.SUCCESS Then
             iComPortOpen = False
         Else
             iComPortOpen = True
@@ -255,7 +255,7 @@ Public Class clsIncon
         ' outcome of reading register 0.
         Timeout = False
         GetSingleRegister(0)
-        iIsConnected = Result = WSMBS.Result.Result_OK
+        iIsConnected = Result = WSMBS.Result.SUCCESS
         Return iIsConnected
     End Function
 
@@ -401,7 +401,7 @@ Public Class clsIncon
         Catch ex As Exception
             AccessError(ex)
         End Try
-        If Result = WSMBS.Result.Result_OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             ' Each 16-bit register gives two characters, high byte first.
             For i = 0 To 3
                 'assign higher byte to Reg(2*i)
@@ -434,7 +434,7 @@ Public Class clsIncon
         Catch ex As Exception
             AccessError(ex)
         End Try
-        If Result = WSMBS.Result.Result_OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             ' The first register read is the high word and the second the low word.
             RegConv.R0 = Registers(0)
             RegConv.R1 = Registers(1)
@@ -459,7 +459,7 @@ Public Class clsIncon
         Catch ex As Exception
             AccessError(ex)
         End Try
-        If Result = WSMBS.Result.Result_OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             ' Registers holds signed Shorts, so register values above 32767 come back negative.
             ' For example, 65386 reads as -150.
             RegValue = Convert.ToInt32(Registers(0))
@@ -559,7 +559,7 @@ Public Class clsIncon
     End Sub
 
     Private Sub ComAnalysis(ByVal Result As WSMBS.Result)
-        If Result <> WSMBS.Result.Result_OK Then
+        If Result <> WSMBS.Result.SUCCESS Then
             RcvString = "err"
             ' Timeout stays True until IsUnitReady resets it.
             Timeout = True

@@ -160,7 +160,7 @@ Public Class clsMR310ModBusCommands
     Public Function IsUnitReady() As Boolean
 
         GetSingleRegister(0)
-        Return (Result = WSMBS.Result.OK)
+        Return (Result = WSMBS.Result.SUCCESS)
 
     End Function
 
@@ -700,7 +700,7 @@ Public Class clsMR310ModBusCommands
                                              RegAddress,
                                              4, Registers)
 
-        If Result = WSMBS.Result.OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             For x As Integer = 0 To 3
                 resultBytes(x * 2) = CType((Registers(x) \ 256), Byte)
                 resultBytes(x * 2 + 1) = CType((Registers(x) Mod 256), Byte)
@@ -723,7 +723,7 @@ Public Class clsMR310ModBusCommands
         Result = WSMBS1.ReadHoldingRegisters(DeviceAddress,
                                              RegAddress,
                                              4, Registers)
-        If Result <> WSMBS.Result.OK Then
+        If Result <> WSMBS.Result.SUCCESS Then
             ' On failure all four readings become zero, so minMaxReadings then returns 0.0 for
             ' each.
             Array.Clear(Registers, 0, 4)
@@ -735,7 +735,7 @@ Public Class clsMR310ModBusCommands
         Result = WSMBS1.ReadHoldingRegisters(DeviceAddress,
                                              RegAddress,
                                              2, Registers)
-        If Result = WSMBS.Result.OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             RegConv.R0 = Registers(0)
             RegConv.R1 = Registers(1)
             ' Registers(0) is treated as the high word, matching SendDoubleRegister.
@@ -751,7 +751,7 @@ Public Class clsMR310ModBusCommands
         Result = WSMBS1.ReadHoldingRegisters(DeviceAddress,
                                              RegAddress,
                                              1, Registers)
-        If Result = WSMBS.Result.OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             RegValue = (Convert.ToInt32(Registers(0)))
             RcvString = RegValue.ToString()
 
@@ -820,7 +820,7 @@ Public Class clsMR310ModBusCommands
     ''' </summary>
     Private Sub ComAnalysis(ByVal Result As WSMBS.Result)
 
-        If Result <> WSMBS.Result.OK Then
+        If Result <> WSMBS.Result.SUCCESS Then
             RcvString = "err"
         End If
 

@@ -96,7 +96,7 @@ Public Class clsMR310ModBusUniversal
         Result = WSMBS1.Connect(PortName, iBaudrate)
 
         Try
-            If Result = WSMBS.Result.RES_OK Then
+            If Result = WSMBS.Result.SUCCESS Then
                 ' A name shorter than five characters, including "err" after a failed read, makes
                 ' Substring throw, and that is reported as a failed connection. Any other name
                 ' leaves Connected and ConnectionString as they were.
@@ -125,7 +125,7 @@ Public Class clsMR310ModBusUniversal
     Public Sub InitPortTCP_IP(ByVal IPAddress As String)
         WSMBS1 = New clsWSMBT
         Result = WSMBS1.Connect(IPAddress, iPort)
-        If Result = WSMBS.Result.RES_OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             Connected = True
             ok = True
             Connected = True
@@ -140,7 +140,7 @@ Public Class clsMR310ModBusUniversal
         WSMBS1.Baudrate = iBaudrate
         WSMBS1.PortName = PortName
         Result = WSMBS1.Connect(PortName, iBaudrate)
-        If Result = WSMBS.Result.RES_OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             ' This is an exact match, so the 8-character text must be the five letters followed
             ' only by NUL padding. This method has no Try, so a failed version conversion
             ' propagates.
@@ -169,7 +169,7 @@ Public Class clsMR310ModBusUniversal
     Public Function IsUnitReady() As Boolean
         GetSingleRegister(0)
         ' Only whether status register 0 could be read counts; its value is not checked.
-        If Result = WSMBS.Result.RES_OK Then Return True Else Return False
+        If Result = WSMBS.Result.SUCCESS Then Return True Else Return False
     End Function
     Public Property EncoderCount() As String
         Get
@@ -779,7 +779,7 @@ Public Class clsMR310ModBusUniversal
         Else
             Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 4, Registers)
         End If
-        If Result = WSMBS.Result.RES_OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             Dim i As Integer
             For i = 0 To 3
                 ' Each register gives its high byte and then its low byte, so 4 registers make 8
@@ -804,7 +804,7 @@ Public Class clsMR310ModBusUniversal
         Else
             Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 10, Registers)
         End If
-        If Result = WSMBS.Result.RES_OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             RcvString = String.Empty
             For i As Integer = 0 To 9
                 ' Each value is padded to at least four characters, and the values are
@@ -822,7 +822,7 @@ Public Class clsMR310ModBusUniversal
         Else
             Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 4, Registers)
         End If
-        If Result <> WSMBS.Result.RES_OK Then
+        If Result <> WSMBS.Result.SUCCESS Then
             ' Clearing the first four registers makes minMaxReadings return 0 for every value
             ' after a failed read.
             Array.Clear(Registers, 0, 4)
@@ -835,7 +835,7 @@ Public Class clsMR310ModBusUniversal
         Else
             Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 2, Registers)
         End If
-        If Result = WSMBS.Result.RES_OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             'Do conversion of bytes here...
             RegConv.R0 = Registers(0)
             RegConv.R1 = Registers(1)
@@ -851,7 +851,7 @@ Public Class clsMR310ModBusUniversal
         Else
             Result = WSMBS1.ReadInputRegisters(DeviceAddress, RegAddress, 1, Registers)
         End If
-        If Result = WSMBS.Result.RES_OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             RegValue = Convert.ToInt32(Registers(0))
             RcvString = RegValue.ToString
         End If
@@ -863,7 +863,7 @@ Public Class clsMR310ModBusUniversal
         Else
             Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 1, Registers)
         End If
-        If Result = WSMBS.Result.RES_OK Then
+        If Result = WSMBS.Result.SUCCESS Then
             RegValue = Convert.ToInt32(Registers(0))
             RcvString = RegValue.ToString
         End If
@@ -920,7 +920,7 @@ Public Class clsMR310ModBusUniversal
         ComAnalysis(Result)
     End Sub
     Private Sub ComAnalysis(ByVal Result As WSMBS.Result)
-        If Result <> WSMBS.Result.RES_OK Then
+        If Result <> WSMBS.Result.SUCCESS Then
             ' RcvString becomes "err" only on failure, so a successful write leaves it at the last
             ' read value. The three events fire after every request, whether it succeeded or not,
             ' on the calling thread.

@@ -172,7 +172,7 @@ Public Class clsMR330ModBusCommands
 
         Result = WSMBS1.Open()
 
-        If Result <> Result.OK Then
+        If Result <> Result.SUCCESS Then
             iComPortOpen = False
         Else
             iComPortOpen = True
@@ -245,7 +245,7 @@ Public Class clsMR330ModBusCommands
         Timeout = False
         GetSingleRegister(0)
         If R400_DeviceName.Substring(0, 2) = "MR" Then
-            iIsConnected = Result = Result.OK
+            iIsConnected = Result = Result.SUCCESS
         Else
             iIsConnected = False
         End If
@@ -334,7 +334,7 @@ Public Class clsMR330ModBusCommands
             AccessError(ex)
         End Try
 
-        If Result = Result.OK Then
+        If Result = Result.SUCCESS Then
 
 
             For Reg = 0 To 3
@@ -364,7 +364,7 @@ Public Class clsMR330ModBusCommands
         Catch ex As Exception
             AccessError(ex)
         End Try
-        If Result = Result.OK Then
+        If Result = Result.SUCCESS Then
             RegConv.R0 = Registers(0)
             RegConv.R1 = Registers(1)
             RegValue = RegConv.Count
@@ -384,7 +384,7 @@ Public Class clsMR330ModBusCommands
         Catch ex As Exception
             AccessError(ex)
         End Try
-        If Result = Result.OK Then
+        If Result = Result.SUCCESS Then
 
             RegValue = Convert.ToInt32(Registers(0))
             RcvString = RegValue.ToString
@@ -517,7 +517,7 @@ Public Class clsMR330ModBusCommands
 
     Private Sub ComAnalysis(ByVal Result As Result)
 
-        If Result <> Result.OK Then
+        If Result <> Result.SUCCESS Then
             RcvString = "err"
             Timeout = True
         End If

@@ -381,8 +381,8 @@ Public Class clsMR341ModBusCommands
 
         WSMBS1.BaudRate = iBaudrate
         WSMBS1.PortName = iComPortName
-        WSMBS1.Mode = WSMBS.Mode.RemoteTerminalUnit
-        WSMBS1.Parity = WSMBS.Parity.No
+        WSMBS1.Mode = WSMBS.Mode.RTU
+        WSMBS1.Parity = WSMBS.Parity.None
         WSMBS1.ResponseTimeout = CUInt(200)
         WSMBS1.StopBits = 1
         WSMBS1.LicenseKey("XXXX-XXXX-XXXX-XXXX-XXXX-XXXX")

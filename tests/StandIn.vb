@@ -1,0 +1,44 @@
+' Test helper: runs the device stand-in (stubs/DeviceStandIn) for a test, over TCP on 127.0.0.1 or
+' over a socat pty pair whose app end is a /dev/ttyUSBn link.
+Imports System.Diagnostics
+
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class StandIn
+    Implements IDisposable
+    Private ReadOnly Procs As New List(Of Process)
+    Public Shared NextTty As Integer = 70
+    Public PortName As String
+
+    Private Function Start(ByVal File As String, ByVal Args As String) As Process
+        Dim p As Process = Process.Start(New ProcessStartInfo(File, Args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Procs.Add(p)
+        Return p
+    End Function
+
+    ''' <summary>Plays the unit of DataFile; Mode is tcp (port 1312, the MR320's), rtu, iso or fluke.</summary>
+    Public Sub New(ByVal DataFile As String, ByVal Mode As String)
+        Dim exe As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DeviceStandIn.exe")
+        Dim data As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, DataFile)
+        If Mode = "tcp" Then
+            Start("mono", String.Join(" ", exe, data, "tcp", 1312)).StandardOutput.ReadLine()
+        Else
+            Dim n As Integer = Threading.Interlocked.Increment(NextTty)
+            PortName = "/dev/ttyUSB" & n
+            Dim dev As String = "/tmp/devport" & n
+            Start("socat", "pty,raw,echo=0,link=" & PortName & " pty,raw,echo=0,link=" & dev)
+            For i As Integer = 1 To 50
+                If IO.File.Exists(PortName) AndAlso IO.File.Exists(dev) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Start("mono", String.Join(" ", exe, data, Mode, dev)).StandardOutput.ReadLine()
+        End If
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each p As Process In Procs
+            If Not p.HasExited Then p.Kill()
+            p.WaitForExit()
+        Next
+    End Sub
+End Class
