@@ -10,6 +10,10 @@ Public Class StandIn
     Public Shared NextTty As Integer = 70
     Public PortName As String
 
+    Private Sub StartStandIn(ByVal Args As String)
+        If Start("mono", Args).StandardOutput.ReadLine() Is Nothing Then Throw New InvalidOperationException("the device stand-in did not start: " & Args)
+    End Sub
+
     Private Function Start(ByVal File As String, ByVal Args As String) As Process
         Dim p As Process = Process.Start(New ProcessStartInfo(File, Args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Procs.Add(p)
@@ -21,7 +25,7 @@ Public Class StandIn
         Dim exe As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DeviceStandIn.exe")
         Dim data As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, DataFile)
         If Mode = "tcp" Then
-            Start("mono", String.Join(" ", exe, data, "tcp", 1312)).StandardOutput.ReadLine()
+            StartStandIn(String.Join(" ", exe, data, "tcp", 1312))
         Else
             Dim n As Integer = Threading.Interlocked.Increment(NextTty)
             PortName = "/dev/ttyUSB" & n
@@ -31,7 +35,7 @@ Public Class StandIn
                 If IO.File.Exists(PortName) AndAlso IO.File.Exists(dev) Then Exit For
                 Threading.Thread.Sleep(100)
             Next
-            Start("mono", String.Join(" ", exe, data, Mode, dev)).StandardOutput.ReadLine()
+            StartStandIn(String.Join(" ", exe, data, Mode, dev))
         End If
     End Sub
 

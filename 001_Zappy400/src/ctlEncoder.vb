@@ -465,7 +465,7 @@ Partial Public Class ctlEncoder
 
         'download the Init commandos
         Thread.Sleep(200)
-        MR310.SendCommand(clsMR310ModBusUniversal.DataID.wr_Init, CStr(2), CStr(1))
+        MR310.SendCommand(clsMR310ModBusUniversal.DataID.WriteCoil, CStr(2), CStr(1))
 
     End Sub
 
@@ -474,7 +474,7 @@ Partial Public Class ctlEncoder
         ByVal e As System.EventArgs) Handles btnRestoreDefault.Click
         ' The button stays disabled while the reset and the blocking read-back run.
         btnRestoreDefault.Enabled = False
-        MR310.SendCommand(clsMR310ModBusUniversal.DataID.wr_Init, CStr(4), CStr(1))
+        MR310.SendCommand(clsMR310ModBusUniversal.DataID.WriteCoil, CStr(4), CStr(1))
         ' The device gets 1 s after the reset before its defaults are read back.
         Thread.Sleep(1000)
         UpLoadParameters()

@@ -113,6 +113,7 @@ Public Class frmZappy400
     ''' </summary>
     Private Sub frmZappy_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         InitInstructionScreen()
+        InitSplashScreen()
         SetToolbarButtonsInitial()
         txtIPAddress.Text = My.Settings.IPAddress
         GetProtocolSetting()
@@ -205,6 +206,7 @@ Public Class frmZappy400
         If encoder IsNot Nothing Then
             InitEncoderScreen()
             encoder.MR310 = MR310
+            diagnostic.encoder = encoder
             diagnostic.MR310 = MR310
             operate.MR310 = MR310
         Else
@@ -366,6 +368,7 @@ Public Class frmZappy400
         Next
         If Name = "SplashScreen" Then
             gbSelectConnection.Visible = True
+            gbSelectConnection.BringToFront()
             Me.Text = "ZAPPY - Encoder Setup  (Modbus TCP/IP); VER4.02 [ 2004 - 2017 by EXAMPLE CORP ]  "
         End If
     End Sub

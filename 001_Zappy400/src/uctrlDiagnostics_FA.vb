@@ -605,11 +605,11 @@ Public Class uctrlDiagnostics_FA
     End Sub
 
     Private Sub btnSaveConfig_Click(sender As System.Object, e As System.EventArgs) Handles btnSaveConfig.Click
-        MR310.SendCommand(clsMR310ModBusUniversal.DataID.Messdaten, 5, 1)
+        MR310.SendCommand(clsMR310ModBusUniversal.DataID.WriteCoil, 5, 1)
     End Sub
 
     Private Sub btnRestoreConfig_Click(sender As System.Object, e As System.EventArgs) Handles btnRestoreConfig.Click
-        MR310.SendCommand(clsMR310ModBusUniversal.DataID.Messdaten, 6, 1)
+        MR310.SendCommand(clsMR310ModBusUniversal.DataID.WriteCoil, 6, 1)
     End Sub
 
     Private Sub tbarCHA_Scroll(sender As Object, e As System.EventArgs) Handles tbarCHA.ValueChanged

@@ -920,6 +920,7 @@ Public Class clsMR310ModBusUniversal
         ComAnalysis(Result)
     End Sub
     Private Sub ComAnalysis(ByVal Result As WSMBS.Result)
+        OnTimeout = (Result <> WSMBS.Result.SUCCESS)
         If Result <> WSMBS.Result.SUCCESS Then
             ' RcvString becomes "err" only on failure, so a successful write leaves it at the last
             ' read value. The three events fire after every request, whether it succeeded or not,

@@ -43,6 +43,102 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("234")>  _
+        Public Property DeviceAddress() As Integer
+            Get
+                Return CType(Me("DeviceAddress"),Integer)
+            End Get
+            Set
+                Me("DeviceAddress") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property ComPort() As String
+            Get
+                Return CType(Me("ComPort"),String)
+            End Get
+            Set
+                Me("ComPort") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("127.0.0.1")>  _
+        Public Property IPAddress() As String
+            Get
+                Return CType(Me("IPAddress"),String)
+            End Get
+            Set
+                Me("IPAddress") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("2")>  _
+        Public Property Protocol() As Integer
+            Get
+                Return CType(Me("Protocol"),Integer)
+            End Get
+            Set
+                Me("Protocol") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")>  _
+        Public Property RS422Index() As Integer
+            Get
+                Return CType(Me("RS422Index"),Integer)
+            End Get
+            Set
+                Me("RS422Index") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("2")>  _
+        Public Property SampleInterval() As Integer
+            Get
+                Return CType(Me("SampleInterval"),Integer)
+            End Get
+            Set
+                Me("SampleInterval") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("1")>  _
+        Public Property YScale() As Integer
+            Get
+                Return CType(Me("YScale"),Integer)
+            End Get
+            Set
+                Me("YScale") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("2")>  _
+        Public Property XScale() As Integer
+            Get
+                Return CType(Me("XScale"),Integer)
+            End Get
+            Set
+                Me("XScale") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
