@@ -5,22 +5,18 @@ Imports Zappy400
 ''' <summary>Zappy400's main form as the program starts it, against the MR320 stand-in.</summary>
 Public Class Zappy400Tests
 
-    ''' <summary>Pumps the form's messages until Done holds or 10 s have passed.</summary>
-    Public Shared Function Pump(ByVal Done As Func(Of Boolean)) As Boolean
-        Dim deadline As DateTime = Now.AddSeconds(10)
-        While Not Done() AndAlso Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        End While
-        Return Done()
-    End Function
-
-    ''' <summary>Shows the main form and connects it over Modbus TCP/IP to 127.0.0.1.</summary>
-    Public Shared Function StartConnected() As frmZappy400
+    ''' <summary>Shows the main form and connects it: over Modbus TCP/IP to 127.0.0.1, or over the unit's serial pair.</summary>
+    Public Shared Function StartConnected(Optional ByVal Mode As String = "tcp", Optional ByVal Unit As StandIn = Nothing) As frmZappy400
         Dim f As New frmZappy400
         f.Show()
-        f.rbModbusTCP_IP.Checked = True
-        f.txtIPAddress.Text = "127.0.0.1"
+        Select Case Mode
+            Case "tcp"
+                f.rbModbusTCP_IP.Checked = True
+                f.txtIPAddress.Text = "127.0.0.1"
+            Case "rtu" : f.rbSerialModbusRTU.Checked = True
+            Case "iso" : f.rbSerialISO.Checked = True
+        End Select
+        If Mode <> "tcp" Then f.cbComPort.SelectedItem = Unit.PortName
         f.btnConnect.PerformClick()
         Pump(Function() f.btnConnect.Text = "Disconnect !")
         Return f

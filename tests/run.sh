@@ -6,11 +6,14 @@ cd "$(dirname "$0")/.."
 dotnet build Suite.slnx -c Release -v q -nologo || exit 1
 mkdir -p stubs/serial/bin
 gcc -shared -fPIC -o stubs/serial/bin/ptyshim.so stubs/serial/ptyshim.c -ldl || exit 1
+# The runner runs from the tests' folder, so the files the programs keep beside their executable
+# (help files, ZPRS422.TXT, MR310.INF) are found there.
+bin=tests/bin/Release/net48
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.* "$bin"/
 home=$(mktemp -d)
 out=$(mktemp)
 HOME=$home MONO_IOMAP=all LD_PRELOAD=$PWD/stubs/serial/bin/ptyshim.so xvfb-run -a -s "-screen 0 1280x1024x24" \
-  mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe \
-  tests/bin/Release/net48/Tests.dll -parallel none "$@" 2>&1 | tee "$out"
+  mono "$bin/xunit.console.exe" "$bin/Tests.dll" -parallel none "$@" 2>&1 | tee "$out"
 rc=${PIPESTATUS[0]}
 line=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" "$out" | tail -1)
 if [ -n "$line" ]; then

@@ -419,7 +419,7 @@ Partial Public Class ctlEncoder
         Dim Loadvalue As String
         Dim myRegister As String
         Dim inID As Integer
-        Dim i As Integer = 1
+        Dim i As Integer = 0
         Refresh()
         cmdTable.GetCmdTable.AcceptChanges()
         MaxStatus = cmdTable.GetCmdTable.Rows.Count
