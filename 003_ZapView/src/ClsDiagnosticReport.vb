@@ -24,7 +24,7 @@ Public Class clsDiagnosticReport
 
         EndDate = Now.AddMilliseconds(DelayInMs)
         Do Until Now >= EndDate
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
         Loop
     End Sub
 

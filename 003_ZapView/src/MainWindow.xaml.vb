@@ -773,7 +773,7 @@ Public Class MainWindow
             ' SSIDisplay_VisibleChanged re-enables it when the display is hidden.
             tabRealTime.IsEnabled = False
             ' wait for the tab change 
-            Threading.Thread.Sleep(300)
+            System.Threading.Thread.Sleep(300)
             SSIDisplay.Visible = Not SSIDisplay.Visible
         Else
             tabRealTime.IsEnabled = True

@@ -83,7 +83,7 @@ Public Class usrChart
         Dim time As DateTime = New DateTime()
         time = Now.AddMilliseconds(DelayInMs)
         While Now < time
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
         End While
     End Sub
 
