@@ -1,6 +1,6 @@
 ''' <summary>
 ''' A small window that shows the MR330's angle (MainWindow feeds it), as a needle on a dial and
-''' as text. Closing hides it, so the View menu can show it again.
+''' as text. It has no close box: the View menu shows and hides it.
 ''' </summary>
 Public Class AngleGauge
     Inherits System.Windows.Forms.Form
@@ -10,6 +10,7 @@ Public Class AngleGauge
         Text = "Angle"
         ClientSize = New Size(200, 220)
         FormBorderStyle = FormBorderStyle.FixedToolWindow
+        ControlBox = False
         DoubleBuffered = True
     End Sub
 
@@ -30,12 +31,5 @@ Public Class AngleGauge
         Dim a As Double = (iAngle - 90) * Math.PI / 180
         g.DrawLine(New Pen(Color.Red, 3), c, New PointF(CSng(c.X + 85 * Math.Cos(a)), CSng(c.Y + 85 * Math.Sin(a))))
         g.DrawString(iAngle.ToString & "°", Font, Brushes.Black, 85, 198)
-    End Sub
-
-    Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)
-        If e.CloseReason = CloseReason.UserClosing Then
-            e.Cancel = True
-            Visible = False
-        End If
     End Sub
 End Class

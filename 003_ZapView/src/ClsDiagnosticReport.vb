@@ -121,9 +121,8 @@ Public Class clsDiagnosticReport
                 StreamWriter.WriteLine("   Parameter List")
                 StreamWriter.WriteLine("   --------------")
                 For Each Cmd In MR330.ListCommands
-                    ' Omits commands whose name, after its first three characters, is exactly
-                    ' "FC5".
-                    If Cmd.Cmd.Substring(3) <> "FC5" Then
+                    ' Omits the coil commands, whose names begin with "FC5".
+                    If Cmd.Cmd.Substring(0, 3) <> "FC5" Then
                         ' The register is right-aligned in 8 columns, the name is dot-padded to
                         ' 24, and the value is dot-padded on the left to 10.
                         StreamWriter.WriteLine(Cmd.Register.PadLeft(8, " "c) & "  " & Cmd.Cmd.PadRight(24, "."c) & Cmd.Value.PadLeft(10, "."c))

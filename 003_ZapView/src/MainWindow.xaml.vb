@@ -99,9 +99,9 @@ Public Class MainWindow
         InitUserControls()
         btnSaveEEPROM.Visibility = System.Windows.Visibility.Hidden
         btnNoSave.Visibility = System.Windows.Visibility.Hidden
-        ' SetMenuSaveReminder flips the Tag, so the value read here is inverted on the next line.
+        ' SetMenuSaveReminder flips the Tag, so the inverse of the setting is put here first.
         ' A True Tag means the Save and Don't Save buttons appear on parameter changes.
-        mnuSaveReminder.Tag = My.Settings.ShowSave
+        mnuSaveReminder.Tag = Not My.Settings.ShowSave
         SetMenuSaveReminder()
         MR330.EventReport = True
         Me.WindowStartupLocation = System.Windows.WindowStartupLocation.CenterOwner
@@ -547,7 +547,7 @@ Public Class MainWindow
 
     Private Sub btnSaveEEPROM_Click(ByVal sender As System.Object, _
                          ByVal e As System.Windows.RoutedEventArgs) _
-                         Handles btnNoSave.Click
+                         Handles btnSaveEEPROM.Click
 
         ' SaveButtonEnable becomes True in InitUserControls; until then clicks do nothing.
         If SaveButtonEnable Then
@@ -560,9 +560,8 @@ Public Class MainWindow
     End Sub
     Private Sub btnNoSave_Click(ByVal sender As System.Object, _
                         ByVal e As System.Windows.RoutedEventArgs) _
-                        Handles btnSaveEEPROM.Click
+                        Handles btnNoSave.Click
         If SaveButtonEnable Then
-            MR330.FC52_SaveEEPROM()
             btnSaveEEPROM.Visibility = System.Windows.Visibility.Hidden
             btnNoSave.Visibility = System.Windows.Visibility.Hidden
         End If
