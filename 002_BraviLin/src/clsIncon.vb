@@ -277,7 +277,7 @@ Public Class clsIncon
 
     Public Function GetAnySingle(ByVal Register As Short) As Integer
         GetSingleRegister(Register)
-        Return RegConv.R1
+        Return Registers(0)
     End Function
     Public Function GetAnyDouble(ByVal Register As Short) As Integer
         GetDoubleRegister(Register)

@@ -360,8 +360,8 @@ Public Class clsMR306ModBusCommands
     ' ===============================================
     Public Sub R001_PositionAsync()
         ' Each property read here is a separate bus transfer. TryParse sets the target to 0 when
-        ' parsing fails, so a failed read ("err") leaves Sens_Level and Status at 0.
-        Integer.TryParse(Me.R001_ReportLevel, Me.Sens_Level)
+        ' parsing fails, so a failed read ("err") leaves Report_Level and Status at 0.
+        Integer.TryParse(Me.R001_ReportLevel, Me.Report_Level)
         Integer.TryParse(Me.R000_SystemStatus, Me.Status)
         ' StatusChanged fires only when the status differs from the previous read. LastStatus
         ' starts at 0, so the first nonzero status raises it.
@@ -375,9 +375,9 @@ Public Class clsMR306ModBusCommands
     ' Combined Report
     '================================================
     Public Sub R001_PositionAngleAsync()
-        ' Both fields come from register 1 through two separate transfers. Val("err") is 0, so a
-        ' failed read sets them to 0.
-        Me.Sens_Level = CInt(Int(Val(Me.R001_ReportLevel)))
+        ' Sens_Level comes from register 2 and Report_Level from register 1, through two separate
+        ' transfers. Val("err") is 0, so a failed read sets them to 0.
+        Me.Sens_Level = CInt(Int(Val(Me.R002_Senslevel)))
         Me.Report_Level = CInt(Val(Me.R001_ReportLevel))
     End Sub
 
@@ -396,8 +396,8 @@ Public Class clsMR306ModBusCommands
     '
     Public Sub R000_Stat_Sens_Rep_Async()
         Me.GetMultiRegister(0, 3)
-        Me.Sens_Level = Me.Registers(1)
-        Me.Report_Level = Me.Registers(2)
+        Me.Sens_Level = Me.Registers(2)
+        Me.Report_Level = Me.Registers(1)
         Me.Status = Me.Registers(0)
         If Me.Status <> Me.LastStatus Then
             RaiseEvent StatusChanged(Status)
@@ -406,10 +406,10 @@ Public Class clsMR306ModBusCommands
     End Sub
 
     Public Sub R000_Stat_Sens_Rep_Temp_Async()
-        ' Register layout: 0 status, 1 sensor level, 2 report level, 3 temperature.
+        ' Register layout: 0 status, 1 report level, 2 sensor level, 3 temperature.
         Me.GetMultiRegister(0, 4)
-        Me.Sens_Level = Me.Registers(1)
-        Me.Report_Level = Me.Registers(2)
+        Me.Sens_Level = Me.Registers(2)
+        Me.Report_Level = Me.Registers(1)
         Me.Temperature = Me.Registers(3)
         Me.Status = Me.Registers(0)
         If Me.Status <> Me.LastStatus Then

@@ -556,7 +556,7 @@ Public Class clsMR310ModBusCommands
             ' Reading EncoderPeriod performs the register read and refreshes EncPeriod,
             ' EncFrequency and EncRPM as a side effect.
             Dim s As String = Me.EncoderPeriod
-            Dim pp As Integer = RegConv.b3
+            Dim pp As Integer = CInt(s.Split(":"c)(1))
             RegConv.b3 = 0
             Return ((RegConv.Count / pp) * 0.0002).ToString("0.000")
 
@@ -860,7 +860,7 @@ Public Class clsMR310ModBusCommands
                 length = bytes(6) + 9
         End Select
 
-        Math.Min(length, bytes.Length)
+        length = Math.Min(length, bytes.Length)
 
         For cntr = 0 To length - 1
             frameText += Hex(bytes(cntr)).PadLeft(2, "0"c) + " "
@@ -895,10 +895,10 @@ Public Class clsMR310ModBusCommands
 
             Case 16                    ' Write Multiple Registers
 
-                length = bytes(2) + 7
+                length = 8
         End Select
 
-        Math.Min(length, bytes.Length)
+        length = Math.Min(length, bytes.Length)
 
         For cntr = 0 To length - 1
             frameText += Hex(bytes(cntr)).PadLeft(2, "0"c) + " "

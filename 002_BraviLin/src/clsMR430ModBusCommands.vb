@@ -1215,7 +1215,7 @@ Public Class clsMR430ModBusCommands
         Dim TmpDeviceAddress As Short = iDeviceAddress
         iDeviceAddress = CByte(address)
         GetSingleRegister(CUShort(Register))
-        GetAnySingle = RegConv.R1
+        GetAnySingle = Registers(0)
         iDeviceAddress = CByte(TmpDeviceAddress)
 
     End Function
@@ -2082,15 +2082,6 @@ Public Class clsMR430ModBusCommands
             entry.iCmd = MoBs.R140_SW_Test.ToString
             entry.iMode = clsCommands.Mode.RdOnly
             entry.iUser = True
-            entry.iRegCount = 1
-            entry.iVersion = &H3E8
-            Comm.Add(entry)
-
-            entry = New clsCommands
-            entry.iRegister = &H140
-            entry.iCmd = MoBs.R140_SW_Test.ToString
-            entry.iMode = clsCommands.Mode.RdOnly
-            entry.iUser = False
             entry.iRegCount = 1
             entry.iVersion = &H3E8
             Comm.Add(entry)
