@@ -62,7 +62,7 @@ Public Class StandIn
 
     ''' <summary>Ends the unit (and its serial pair): it stops answering.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each p As Process In Procs
+        For Each p As Process In Enumerable.Reverse(Procs)
             If Not p.HasExited Then p.Kill()
             p.WaitForExit()
         Next

@@ -35,7 +35,7 @@ Public Module Ui
     Public Sub AnswerNextDialog(ByVal Answer As Action(Of Form), Optional ByVal Seen As List(Of String) = Nothing)
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
-                               Dim d As Form = Application.OpenForms.Cast(Of Form).ToList.FirstOrDefault(Function(f) f.Modal)
+                               Dim d As Form = Application.OpenForms.Cast(Of Form).ToList.LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
                                If d Is Nothing Then Exit Sub
                                t.Stop()
                                If Seen IsNot Nothing Then Seen.AddRange(AllControls(d).Select(Function(c) c.Text))

@@ -125,7 +125,7 @@ Public Class Zappy400DiagnosticsTests
 
     <Fact>
     Public Sub SaveReportWritesTheValuesAndTheParameterTableOfTheNewConnection()
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath, "zappy-report.TXT")
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath, "zappy-report-" & Guid.NewGuid.ToString("N") & ".TXT")
         Using unit As New StandIn("MR320.txt", "tcp")
             Dim f As frmZappy400 = Zappy400Tests.StartConnected()
             f.btnConnect.PerformClick()

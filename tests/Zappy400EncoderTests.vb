@@ -112,7 +112,7 @@ Public Class Zappy400EncoderTests
 
     <Fact>
     Public Sub SaveParamAndLoadParamWriteAndReadAParFile()
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath, "zappy-test.PAR")
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath, "zappy-test-" & Guid.NewGuid.ToString("N") & ".PAR")
         Using unit As New StandIn("MR320.txt", "tcp")
             Dim f As frmZappy400 = Zappy400Tests.StartConnected()
             ClickToolbar(f.tbrMain, "Upload to PC")

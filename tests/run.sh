@@ -13,7 +13,7 @@ cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.* "$bin"/
 home=$(mktemp -d)
 out=$(mktemp)
 HOME=$home MONO_IOMAP=all LD_PRELOAD=$PWD/stubs/serial/bin/ptyshim.so xvfb-run -a -s "-screen 0 1280x1024x24" \
-  mono --debug "$bin/xunit.console.exe" "$bin/Tests.dll" -noappdomain -parallel none "$@" 2>&1 | tee "$out"
+  timeout 1200 mono --debug "$bin/xunit.console.exe" "$bin/Tests.dll" -noappdomain -parallel none "$@" 2>&1 | tee "$out"
 rc=${PIPESTATUS[0]}
 line=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" "$out" | tail -1)
 if [ -n "$line" ]; then
