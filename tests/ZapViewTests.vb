@@ -57,4 +57,26 @@ Public Class ZapViewTests
         End Using
         IO.File.Delete(file)
     End Sub
+    <Fact>
+    Public Sub SerialDialogOpensThePortAndFindsTheUnit()
+        Using unit As New StandIn("MR330.txt", "rtu")
+            Dim m As New clsMR330ModBusCommands
+            m.Initport("/dev/ttyUSB-none", 57600)                ' as MainWindow starts it, from settings
+            Dim d As New frmSerialPort
+            d.SetMR330 = m
+            Dim shown As String = Nothing
+            AnswerNextDialog(Sub(f)
+                                 shown = d.lblConnection.Text
+                                 d.cbComPort.SelectedItem = unit.PortName
+                                 d.btnOpen.PerformClick()
+                                 d.OK_Button.PerformClick()
+                             End Sub)
+            d.ShowDialog()
+            Assert.Equal("Disconnected !", shown)
+            Assert.Equal("Ready !", d.lblConnection.Text)
+            Assert.Same(m, d.SetMR330)
+            Assert.True(m.IsConnected)
+            m.Close()
+        End Using
+    End Sub
 End Class
