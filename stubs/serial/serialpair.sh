@@ -9,6 +9,6 @@ here=$(cd "$(dirname "$0")" && pwd)
 app=${1:-/dev/ttyUSB7}; dev=${2:-/tmp/devport}
 mkdir -p "$here/bin"
 [ "$here/bin/ptyshim.so" -nt "$here/ptyshim.c" ] || gcc -shared -fPIC -o "$here/bin/ptyshim.so" "$here/ptyshim.c" -ldl
-socat pty,raw,echo=0,link="$app" pty,raw,echo=0,link="$dev" &
+socat pty,raw,echo=0,link="$app" pty,raw,echo=0,link="$dev" >/dev/null 2>&1 &
 for i in $(seq 50); do [ -e "$app" ] && [ -e "$dev" ] && break; sleep 0.1; done
 echo "export LD_PRELOAD=$here/bin/ptyshim.so   # socat pid $!: $app <-> $dev"
