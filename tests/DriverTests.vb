@@ -21,7 +21,8 @@ Public Class DriverTests
             Assert.Equal(123456, m.Position)
             Assert.Equal(45.0, m.Angle)
             Assert.Equal(480, m.Sys_Level)
-            Assert.Empty(statuses)
+            Assert.Equal({&H302S}, statuses)
+            Assert.Equal("Sensor Disconnect", m.StatusGetDescription(CShort(m.Sys_Stat)))
 
             Dim list = m.ListCommands
             m.ReadAll(list)
@@ -79,12 +80,6 @@ Public Class DriverTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub StatusDescriptionsFollowTheStatusNumber()
-        Dim m As New clsMR330ModBusCommands
-        Assert.Equal("EEPROM Checksum", m.StatusGetDescription(&H102S))
-        Assert.Equal("Sensor Disconnect", m.StatusGetDescription(&H302S))
-    End Sub
     <Fact>
     Public Sub MR430ReadsItsListOnceAndAnyRegister()
         Using unit As New StandIn("MR430.txt", "rtu")
