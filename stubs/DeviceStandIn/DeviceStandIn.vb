@@ -147,7 +147,7 @@ Module DeviceStandIn
     End Function
 
     ''' <summary>
-    ''' Collects bytes into a frame; FrameDone says whether the bytes so far make a whole frame and
+    ''' Collects bytes into a frame; the handler says whether the bytes so far make a whole frame and
     ''' returns the answer to send (Nothing for none). A pause of 100 ms drops an unfinished frame.
     ''' </summary>
     Delegate Function FrameHandler(ByVal rx As List(Of Byte), ByRef Answer As Byte()) As Boolean
