@@ -12,7 +12,7 @@ Public Class DriverTests
             Assert.True(m.ComPortOpen)
             Assert.True(m.IsUnitReady)
             Assert.Equal("MR330", m.R400_DeviceName)
-            Assert.Equal("2.05", m.R404_Version)
+            Assert.Equal("1.10.3", m.R404_Version)
             Assert.Equal("4711", m.R408_SerialNumber)
 
             Dim statuses As New List(Of Short)
