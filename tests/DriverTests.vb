@@ -121,6 +121,7 @@ Public Class DriverTests
             Assert.Equal(700, m.Sens_Level)
             m.ReadAll(m.ListCommands)
             Assert.Equal("1000", clsMR306ModBusCommands.clsCommands.FindItem(&H201, m.ListCommands).Value)
+            Assert.Equal("700", clsMR306ModBusCommands.clsCommands.FindItem(2, m.ListCommands).Value)
             m.R200_VoltMode = "3"
             Assert.True(unit.Saw("reg 512 = 3"))
             m.FC56_ClearErrorCount()
@@ -168,6 +169,7 @@ Public Class DriverTests
             Assert.Equal("1500", m.R007_SpeedRPM)
             m.R800_SetCalDataSingle(Enumerable.Range(100, 64).Select(Function(i) CShort(i)).ToArray)
             Assert.True(unit.Saw("reg 2111 = 163"))
+            Assert.Equal("3600", m.R201_VoltScale)
             m.R201_VoltScale = "1800"
             Assert.True(unit.Saw("reg 513 = 1800"))
             m.FC53_RestoreEEPROM()
@@ -192,7 +194,17 @@ Public Class DriverTests
             m.R003_SetPosition = "90"
             Assert.True(unit.Saw("reg 3 = 90"))
             Assert.Equal("820", m.R002_Amplitude)
+            Dim statuses As New List(Of Short)
+            AddHandler m.StatusChanged, Sub(s) statuses.Add(s)
+            m.EventReport = True
+            m.DeviceAddress = 5                                         ' no unit answers: a timeout
+            m.GetAnySingle(2)
+            m.DeviceAddress = 128
+            m.GetAnySingle(2)
             m.Close()
+            m.GetAnySingle(2)                                           ' a closed port: an error
+            Assert.Equal({1S, 0S, &H21S}, statuses)
+            Assert.Equal(&H21, m.Sys_Stat)
         End Using
     End Sub
 

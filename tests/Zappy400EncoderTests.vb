@@ -65,6 +65,7 @@ Public Class Zappy400EncoderTests
             Assert.Equal("Disconnect !", f.btnConnect.Text)
             ClickToolbar(f.tbrMain, "Upload to PC")
             Assert.Equal("MR320", Table.Rows(0)(7))
+            Assert.Equal("2.21", Table.Rows(1)(7))
             Assert.Equal(3160320.0, Table.Rows(2)(7))
             Assert.Equal(360.0, Table.Rows(5)(7))
             Assert.Equal(1000.0, Table.Rows(9)(7))
@@ -103,6 +104,8 @@ Public Class Zappy400EncoderTests
             Dim f As frmZappy400 = Zappy400Tests.StartConnected()
             ClickToolbar(f.tbrMain, "Encoder")
             Table.Rows(5)(7) = "5"
+            ClickToolbar(f.tbrMain, "Save to Unit")
+            Assert.True(unit.Saw("reg 272 = 5"))
             Encoder(f).btnRestoreDefault.PerformClick()
             Assert.True(unit.Saw("coil 4 = True"))
             Assert.Equal(360.0, Table.Rows(5)(7))

@@ -55,9 +55,10 @@ Public Class clsCommandList
         AddHandler Table.ColumnChanging, AddressOf ValueChanging
     End Sub
 
-    ''' <summary>A value that is a number is kept as one; other text ("err", a name) stays text.</summary>
+    ''' <summary>A value that is a number is kept as one; other text ("err", a name) and the text rows' values (name, version) stay text.</summary>
     Private Sub ValueChanging(ByVal sender As Object, ByVal e As DataColumnChangeEventArgs)
-        If e.Column.Ordinal = 7 AndAlso TypeOf e.ProposedValue Is String AndAlso IsNumeric(e.ProposedValue) Then e.ProposedValue = CDbl(e.ProposedValue)
+        Dim TextRow As Boolean = Not e.Row.IsNull(8) AndAlso (e.Row(8) = ID.ReadHoldingText OrElse e.Row(8) = ID.ISOReadHoldingText)
+        If e.Column.Ordinal = 7 AndAlso Not TextRow AndAlso TypeOf e.ProposedValue Is String AndAlso IsNumeric(e.ProposedValue) Then e.ProposedValue = CDbl(e.ProposedValue)
     End Sub
 
     Public Sub LoadCmdTableModbus()

@@ -564,6 +564,12 @@ Public Class clsIncon
             ' Timeout stays True until IsUnitReady resets it.
             Timeout = True
         End If
+        ' bit0 and bit5 of Status follow each transfer's Result (see the header).
+        Dim LastStatus As Short = Status
+        Status = Status And Not &H21S
+        If Result <> WSMBS.Result.SUCCESS Then Status = Status Or &H1S
+        If Result <> WSMBS.Result.SUCCESS And Result <> WSMBS.Result.RESPONSE_TIMEOUT Then Status = Status Or &H20S
+        If DoEventReport And Status <> LastStatus Then RaiseEvent StatusChanged(Status)
         RaiseEvent AckNack(WSMBS1.GetLastErrorString, Val(Result))
         RaiseEvent SendString(TXString)
         RaiseEvent ReceiveString(RXString)

@@ -1609,7 +1609,7 @@ Public Class clsMR306ModBusCommands
             C.iCmd = MoBs.R002_SensLevel.ToString
             C.iMode = clsCommands.Mode.RdOnly
             C.iUser = True
-            C.iRegCount = 2
+            C.iRegCount = 1
             C.iVersion = 1000
             L.Add(C)
             '
@@ -1618,7 +1618,7 @@ Public Class clsMR306ModBusCommands
             C.iCmd = MoBs.R001_Report_Level.ToString
             C.iMode = clsCommands.Mode.RdOnly
             C.iUser = True
-            C.iRegCount = 2
+            C.iRegCount = 1
             C.iVersion = 1000
             L.Add(C)
             '

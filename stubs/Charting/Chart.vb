@@ -2,7 +2,8 @@
 ' ships as an empty shell (ChartAreas.Add and the rest throw NotImplementedException). A plain
 ' chart with only the members Zappy400's uctrlGraph uses: it keeps the series' points, the
 ' titles and the axis values, and draws each series as a line between the first area's axis
-' limits, with the titles above.
+' limits, with the titles above. Each chart redraws when a title's text, a series' points or an
+' axis limit changes.
 Imports System.Collections.ObjectModel
 Imports System.Drawing
 Imports System.Windows.Forms
@@ -18,6 +19,14 @@ Namespace System.Windows.Forms.DataVisualization.Charting
     Public Enum GradientStyle : None : TopBottom : End Enum
     Public Enum IntervalAutoMode : FixedCount : VariableCount : End Enum
     Public Enum AxisEnabled : Auto : [True] : [False] : End Enum
+
+    ''' <summary>Tells the charts that something they draw has changed.</summary>
+    Friend Module ChartChanges
+        Friend Event Changed()
+        Friend Sub Notify()
+            RaiseEvent Changed()
+        End Sub
+    End Module
 
     Public Class ChartNamedElement
         Public Property Name As String = ""
@@ -42,7 +51,16 @@ Namespace System.Windows.Forms.DataVisualization.Charting
 
     Public Class Title
         Inherits ChartNamedElement
+        Private TitleText As String
         Public Property Text As String
+            Get
+                Return TitleText
+            End Get
+            Set(ByVal value As String)
+                TitleText = value
+                ChartChanges.Notify()
+            End Set
+        End Property
         Public Property Font As Font = Control.DefaultFont
         Public Property Alignment As ContentAlignment
         Public ReadOnly Property Position As New ElementPosition
@@ -64,6 +82,18 @@ Namespace System.Windows.Forms.DataVisualization.Charting
             Dim p As New DataPoint
             p.SetValueY(Y)
             Add(p)
+        End Sub
+        Protected Overrides Sub InsertItem(ByVal index As Integer, ByVal item As DataPoint)
+            MyBase.InsertItem(index, item)
+            ChartChanges.Notify()
+        End Sub
+        Protected Overrides Sub RemoveItem(ByVal index As Integer)
+            MyBase.RemoveItem(index)
+            ChartChanges.Notify()
+        End Sub
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            ChartChanges.Notify()
         End Sub
     End Class
 
@@ -114,8 +144,26 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Public Property Title As String
         Public Property TitleAlignment As StringAlignment
         Public Property TitleFont As Font
+        Private AxisMinimum As Double
+        Private AxisMaximum As Double = 100
         Public Property Minimum As Double
-        Public Property Maximum As Double = 100
+            Get
+                Return AxisMinimum
+            End Get
+            Set(ByVal value As Double)
+                AxisMinimum = value
+                ChartChanges.Notify()
+            End Set
+        End Property
+        Public Property Maximum As Double
+            Get
+                Return AxisMaximum
+            End Get
+            Set(ByVal value As Double)
+                AxisMaximum = value
+                ChartChanges.Notify()
+            End Set
+        End Property
         Public Property Interval As Double
         Public Property Crossing As Double
         Public Property IsLabelAutoFit As Boolean
@@ -184,6 +232,14 @@ Namespace System.Windows.Forms.DataVisualization.Charting
 
         Public Sub New()
             DoubleBuffered = True
+            AddHandler ChartChanges.Changed, AddressOf Redraw
+        End Sub
+        Private Sub Redraw()
+            If Not IsDisposed Then Invalidate()
+        End Sub
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            RemoveHandler ChartChanges.Changed, AddressOf Redraw
+            MyBase.Dispose(disposing)
         End Sub
         Public Sub BeginInit() Implements Global.System.ComponentModel.ISupportInitialize.BeginInit
         End Sub

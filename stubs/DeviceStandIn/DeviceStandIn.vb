@@ -15,6 +15,7 @@
 '   text <register> <text>     two ASCII characters a register, high byte first, NUL padded
 '   reg <register> <v> [<v>]   values of consecutive registers (decimal, or &H hex)
 '   coil <coil> <0|1>
+'   defaults <coil>            writing 1 to this coil puts back every register as the file gives it
 '   reading <text>             meter: the answers to QM, in turn (the last one stays)
 '   id <text>                  meter: the answer to ID
 Imports System.IO.Ports
@@ -28,6 +29,8 @@ Module DeviceStandIn
     Dim Unit As Byte = 1
     Dim Baud As Integer = 9600
     Dim MeterId As String = ""
+    Dim DefaultsCoil As Integer = -1
+    Dim Initial As UShort()
     ReadOnly Lock As New Object
 
     Sub Main(ByVal args As String())
@@ -50,6 +53,7 @@ Module DeviceStandIn
                 Case "unit" : Unit = CByte(w(1))
                 Case "baud" : Baud = CInt(w(1))
                 Case "coil" : Coils(CInt(w(1))) = w(2) = "1"
+                Case "defaults" : DefaultsCoil = CInt(w(1))
                 Case "reg"
                     For i As Integer = 2 To w.Length - 1
                         Registers(CInt(w(1)) + i - 2) = CUShort(CInt(Val(w(i))) And &HFFFF)
@@ -65,6 +69,7 @@ Module DeviceStandIn
                 Case "id" : MeterId = rest
             End Select
         Next
+        Initial = CType(Registers.Clone, UShort())
     End Sub
 
     ''' <summary>Answers one Modbus request PDU with the answer PDU (an exception reply on error).</summary>
@@ -90,6 +95,7 @@ Module DeviceStandIn
                     a.Add(CByte(b.Length)) : a.AddRange(b)
                 Case 5
                     Coils(addr) = qty = &HFF00
+                    If addr = DefaultsCoil AndAlso Coils(addr) Then Array.Copy(Initial, Registers, Registers.Length)
                     Console.WriteLine("coil {0} = {1}", addr, Coils(addr))
                     a.AddRange(p.Skip(1).Take(4))
                 Case 16
