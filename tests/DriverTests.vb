@@ -47,6 +47,8 @@ Public Class DriverTests
             m.FC55_ClearStatus()
             Assert.True(unit.Saw("coil 2 = True"))
             Assert.True(unit.Saw("coil 5 = True"))
+            m.WriteCmd(list.First(Function(c) c.Cmd = "FC56_ClearErrCount"))   ' a function command from the list
+            Assert.True(unit.Saw("coil 6 = True"))
 
             m.R040_ErrorCounts()
             Assert.Equal(3, m.StatusList(0).ErrorCount)
@@ -67,6 +69,8 @@ Public Class DriverTests
 
     <Fact>
     Public Sub UnitReadyNeedsANameBeginningWithMR()
+        Assert.False(New clsMR330ModBusCommands().IsUnitReady)          ' no port yet
+        Assert.False(New clsHBridgeCommands().IsUnitReady)
         Using unit As New StandIn("HBridge.txt", "rtu")
             Dim m As New clsMR330ModBusCommands
             m.Initport(unit.PortName, 57600)
@@ -98,6 +102,10 @@ Public Class DriverTests
             Assert.True(unit.Saw("reg 310 = 6"))
             m.FC54_RestoreFactoyValues()
             Assert.True(unit.Saw("coil 4 = True"))
+            m.WriteCmd(m.ListCommands.First(Function(c) c.Cmd = "FC55_ClearStatus"))
+            Assert.True(unit.Saw("coil 5 = True"))
+            m.DeviceAddress = 5                                         ' no unit answers
+            Assert.False(m.R334_EEBitFields)
             m.Close()
         End Using
     End Sub
@@ -128,6 +136,12 @@ Public Class DriverTests
             Assert.True(unit.Saw("coil 6 = True"))
             m.R040_ErrorCounts()
             Assert.Equal(2, m.StatusList(1).ErrorCount)
+            m.WriteCmd(m.ListCommands.First(Function(c) c.Cmd = "FC53_RestoreFromEEPROM"))
+            Assert.True(unit.Saw("coil 3 = True"))
+            m.DeviceAddress = 5                                         ' no unit answers: nothing changes
+            m.R000_Stat_Sens_Async()
+            Assert.Equal(300, m.Report_Level)
+            Assert.False(m.R334_EEBitFields)
             m.Close()
         End Using
     End Sub
@@ -152,6 +166,13 @@ Public Class DriverTests
             Assert.True(unit.Saw("reg 2048 = 960"))                 ' the last page's first value
             m.FC52_SaveEEPROM()
             Assert.True(unit.Saw("coil 2 = True"))
+            Dim statuses As New List(Of Short)
+            AddHandler m.StatusChanged, Sub(s) statuses.Add(s)
+            m.DeviceAddress = 5                                         ' no unit answers: nothing changes
+            m.R000_Pos_Stat_Async()
+            m.R001_AngleAsync()
+            Assert.Equal(1800.0, m.Angle)
+            Assert.Empty(statuses)
             m.Close()
         End Using
     End Sub
@@ -174,6 +195,8 @@ Public Class DriverTests
             Assert.True(unit.Saw("reg 513 = 1800"))
             m.FC53_RestoreEEPROM()
             Assert.True(unit.Saw("coil 3 = True"))
+            m.DeviceAddress = 5                                         ' no unit answers
+            Assert.False(m.R334_EEBitFields)
             m.Close()
         End Using
     End Sub
@@ -210,13 +233,17 @@ Public Class DriverTests
 
     <Fact>
     Public Sub MR310DriverReadsTheEncoderAndItsPeriod()
-        Using unit As New StandIn("MR320.txt", "rtu")
+        ' The version's last register is erased (all ones).
+        Dim data As String = IO.Path.Combine(IO.Path.GetTempPath, "mr320-erased-" & Guid.NewGuid.ToString("N") & ".txt")
+        IO.File.WriteAllText(data, IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MR320.txt")) & vbLf & "reg &H407 &HFFFF" & vbLf)
+        Using unit As New StandIn(data, "rtu")
             Dim m As New clsMR310ModBusCommands
             m.DeviceAddress = 234
             m.InitPort(unit.PortName)
             Assert.True(m.Connected)
             Assert.True(m.IsUnitReady)
             Assert.Equal("MR320", m.DeviceName)
+            Assert.StartsWith("2.21", m.Version)
             Assert.Equal("12345", m.EncoderCount)
             Assert.Equal("0.250", m.EncoderPeriodMS)                  ' 5000 / 4 * 0.0002
             Dim received As New List(Of String)
@@ -226,8 +253,14 @@ Public Class DriverTests
             Assert.Equal(8, received.Last.Trim.Split(" "c).Length)   ' the reply to a write is 8 bytes
             m.SaveEEPROM()
             Assert.True(unit.Saw("coil 2 = True"))
+            m.DeviceAddress = 5                                         ' a failed read keeps the slits
+            m.Resolution.ToString()
+            m.DeviceAddress = 234
+            m.EncoderPeriodMS.ToString()
+            Assert.Equal(666.67, m.EncRPM, 2)                           ' 60000 / 0.25 s / 360
             m.Close()
         End Using
+        IO.File.Delete(data)
     End Sub
 
     <Fact>
@@ -239,11 +272,35 @@ Public Class DriverTests
             meter.InitPort(unit.PortName)
             Assert.True(meter.Connected)
             Assert.StartsWith("FLUKE 45", meter.Identification)
-            Assert.Equal(1.2345, meter.GetValue)                    ' the first answer is an overload
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")   ' "," is its decimal point
+            Try
+                Assert.Equal(1.2345, meter.GetValue)                    ' the first answer is an overload
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
             Assert.Equal("VDC", meter.GetUnit)
             Assert.StartsWith("VDC,NONE,AUTO", meter.GetQDDA)
             Assert.Contains("Ok!", results)
             meter.Close()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub FlukeGivesUpOnALastingOverloadAndOnSilence()
+        Dim data As String = IO.Path.Combine(IO.Path.GetTempPath, "fluke-ol-" & Guid.NewGuid.ToString("N") & ".txt")
+        IO.File.WriteAllLines(data, {"baud 115200", "id FLUKE 45, V1.6, 1234567", "reading +9.9999E+9,VDC,OL"})
+        Using unit As New StandIn(data, "fluke")
+            Dim meter As New clsFluke
+            meter.InitPort(unit.PortName)
+            Dim value As Task(Of Double) = Task.Run(Function() meter.GetValue)
+            Assert.True(value.Wait(20000))                              ' the meter stays in overload
+            Assert.Equal(9999900000.0, value.Result)
+            unit.Silence()
+            Assert.Equal(0.0, meter.GetValue)                           ' a timeout reads as 0
+            Assert.Equal("T", meter.Identification)
+            meter.Close()
+        End Using
+        IO.File.Delete(data)
     End Sub
 End Class

@@ -60,6 +60,12 @@ Public Class StandIn
         Return Output.Contains(Line)
     End Function
 
+    ''' <summary>Ends the unit but keeps its serial pair open: requests then time out.</summary>
+    Public Sub Silence()
+        Procs.Last.Kill()
+        Procs.Last.WaitForExit()
+    End Sub
+
     ''' <summary>Ends the unit (and its serial pair): it stops answering.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each p As Process In Enumerable.Reverse(Procs)

@@ -83,6 +83,7 @@ Public Class clsFluke
             Connected = True
         Catch ex As Exception
             ok = False
+            RcvString = "T"
             iResult = "Fluke Timeout..!"
             Debug.WriteLine(iResult)
             Connected = False
@@ -142,10 +143,13 @@ Public Class clsFluke
             ParseString = Reading.Split(","c)
             Parse = 0
             Try
-                ' The implicit string-to-Double conversion may throw; the result then stays 0.
-                Parse = ParseString(0)
+                ' The meter writes "." as its decimal point whatever the locale; non-numbers throw
+                ' and the result then stays 0.
+                Parse = Double.Parse(ParseString(0), Globalization.CultureInfo.InvariantCulture)
             Catch ex As Exception
             End Try
+            ' A short reply (the "T" of a timeout) has no unit or state.
+            If ParseString.Length < 3 Then Exit Function
             Dim OlCheck As String = ParseString(2).Substring(0, 2)
             iUnit = ParseString(1)
             ' Readings are expected as "value,unit,state,...", e.g. "1.234E+0,VDC,NORMAL" gives
@@ -197,11 +201,15 @@ Public Class clsFluke
             Dim returnvalue As Double = Parse(RcvString)
             System.Threading.Thread.Sleep(200)
             ' Forcing overload true makes the loop query at least once. It keeps polling QM until
-            ' a non-overload reading arrives, and returns that reading rather than the first one.
+            ' a non-overload reading arrives, for up to 20 queries or until the meter stops
+            ' answering, and returns the last reading rather than the first one.
             olState = True
-            While olState
+            Dim Queries As Integer = 0
+            While olState And Queries < 20
                 Request("QM")
                 result = Parse(RcvString)
+                Queries += 1
+                If Not ok Then Exit While
             End While
             GetValue = result
         End Get

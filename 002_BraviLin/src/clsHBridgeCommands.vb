@@ -325,6 +325,7 @@ Public Class clsHBridgeCommands
         ' swallowed, including the one raised when Initport has never run.
         Try
             iIsConnected = False
+            iComPortOpen = False
             WSMBS1.Close()
         Catch ex As Exception
         End Try
@@ -392,8 +393,9 @@ Public Class clsHBridgeCommands
     ''' <returns>Returns false if the device did not answer.</returns>
     Public Function IsUnitReady() As Boolean
         ' A successful read of the status register counts as connected; the value read is not
-        ' checked.
+        ' checked. A read that is skipped (no port, or busy) leaves the failure set here.
         Timeout = False
+        Result = WSMBS.Result.ISCLOSED
         GetSingleRegister(MoBs.R000_Status)
         iIsConnected = (Result = WSMBS.Result.Success)
         Return (iIsConnected)
@@ -448,6 +450,7 @@ Public Class clsHBridgeCommands
 
     Public Sub R000_Pos_Stat_Async()
         GetMultiRegister(&H0, 2)
+        If Result <> WSMBS.Result.Success Then Exit Sub
 
         ' Status and angle come from one two-register read starting at address 0, so both belong
         ' to the same reply.
@@ -464,6 +467,7 @@ Public Class clsHBridgeCommands
 
     Public Sub R000_Stat_Angle_Lvl_Async()
         GetMultiRegister(&H0, 3)
+        If Result <> WSMBS.Result.Success Then Exit Sub
 
         Status = Registers(0)
         Angle = Registers(1)
@@ -476,6 +480,7 @@ Public Class clsHBridgeCommands
 
     Public Sub R000_Stat_Angle_Lvl_Pos_Async()
         GetMultiRegister(&H0, 4)
+        If Result <> WSMBS.Result.Success Then Exit Sub
 
         Status = Registers(0)
         Angle = Registers(1)
@@ -490,9 +495,8 @@ Public Class clsHBridgeCommands
     Public ReadOnly Property R002_PositionAngle() As String
         Get
             GetSingleRegister(MoBs.R001_Angle)
-            ' RegValue is formatted rather than RcvString, so a failed read returns the value of
-            ' the last successful single or double read instead of "err". That value is also
-            ' stored in Angle.
+            ' A failed read returns "err" and leaves Angle as it was.
+            If Result <> WSMBS.Result.Success Then Return (RcvString)
             RcvString = RegValue.ToString("0")
             Angle = RegValue
             Return (RcvString)
@@ -522,6 +526,7 @@ Public Class clsHBridgeCommands
 
     Public Sub R040_ErrorCounts()
         GetMultiRegister(MoBs.R040_Errors, 16)
+        If Result <> WSMBS.Result.Success Then Exit Sub
         StatusRefreshList(Registers, 16)
     End Sub
 
@@ -696,7 +701,7 @@ Public Class clsHBridgeCommands
     Public ReadOnly Property R334_EEBitFields() As Boolean
         Get
             GetSingleRegister(MoBs.R334_BitField)
-            Return (RcvString)
+            Return (Val(RcvString) <> 0)
         End Get
     End Property
 
@@ -1103,8 +1108,9 @@ Public Class clsHBridgeCommands
     ''' a way to handle a broken connexion situation.</remarks>
     Private Sub AccessError(ByVal ex As System.Exception)
         ' Any exception during a transfer raises Disconnected, but iIsConnected is cleared only
-        ' when WSMBS1 is Nothing. Result keeps its previous value because the assignment that
-        ' threw never completed, and ComAnalysis then runs with that value.
+        ' when WSMBS1 is Nothing. The assignment that threw never completed, so Result is set to
+        ' a failure here, and ComAnalysis then reports it.
+        Result = WSMBS.Result.ISCLOSED
         If (WSMBS1 Is Nothing) Then iIsConnected = False
         RaiseEvent Disconnected()
 
@@ -1141,15 +1147,14 @@ Public Class clsHBridgeCommands
     ''' <returns>True when the timeout has occured and false when the port is ready.</returns>
     Private Function ComIsBusy() As Boolean
         ' Polls the busy flag every 5 ms, up to 100 times, which is about 500 ms. It returns True
-        ' when 96 or more polls were needed, so a flag that clears on one of the last few polls
-        ' still counts as busy. Callers then exit without a transfer, without touching Result or
-        ' RcvString, and without raising any event.
+        ' when the flag is still set after that. Callers then exit without a transfer, without
+        ' touching Result or RcvString, and without raising any event.
         Dim Counter As Integer
         While ComActive And Counter < 100
             System.Threading.Thread.Sleep(5)
             Counter += 1
         End While
-        If (Counter > 95) Then
+        If (ComActive) Then
             Return (True)
         Else
             Return (False)
@@ -1178,8 +1183,8 @@ Public Class clsHBridgeCommands
                 ' Each register holds two characters, high byte first. Example: &H4142 gives "AB".
                 ' Four registers give up to eight characters, and trailing NUL bytes are trimmed,
                 ' so shorter text comes back without padding.
-                RegArray(i * 2) = CInt(Registers(i) \ 256)
-                RegArray((i * 2) + 1) = CInt(Registers(i) Mod 256)
+                RegArray(i * 2) = CInt((Registers(i) And &HFFFF) \ 256)
+                RegArray((i * 2) + 1) = CInt((Registers(i) And &HFFFF) Mod 256)
             Next i
             RegisterValue = ""
             For i = 0 To 7
@@ -1499,7 +1504,7 @@ Public Class clsHBridgeCommands
             End Get
             Set(value As Object)
                 iTag = value
-                OnPropertyChanged(New PropertyChangedEventArgs("SetTag"))
+                OnPropertyChanged(New PropertyChangedEventArgs("Tag"))
             End Set
         End Property
 

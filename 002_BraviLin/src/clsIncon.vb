@@ -291,9 +291,9 @@ Public Class clsIncon
         ' 3 = Cal
         Get
             GetSingleRegister(&H1000)
-            ' RcvString is converted to Integer. After a failed read it holds "err", which does
-            ' not convert and throws.
-            Return RcvString
+            ' RcvString is converted to Integer. After a failed read it holds "err", which Val
+            ' reads as 0.
+            Return Val(RcvString)
         End Get
         Set(ByVal Value As Integer)
             SendSingleRegister(&H1000, Value)
@@ -338,6 +338,8 @@ Public Class clsIncon
     ''' control exists.
     ''' </summary>
     Private Sub AccessError(ByVal ex As Exception)
+        ' The call that threw never set Result, so it is set to a failure here.
+        Result = WSMBS.Result.ISCLOSED
         If WSMBS1 Is Nothing Then
             iIsConnected = False
         End If
@@ -377,7 +379,7 @@ Public Class clsIncon
             Thread.Sleep(5)
             DelayCount += 1
         End While
-        If DelayCount > 95 Then
+        If ComActive Then
             'still busy after 0.5 sec
             Return True
         End If
@@ -405,9 +407,9 @@ Public Class clsIncon
             ' Each 16-bit register gives two characters, high byte first.
             For i = 0 To 3
                 'assign higher byte to Reg(2*i)
-                Reg(2 * i) = Registers(i) \ 256
+                Reg(2 * i) = (Registers(i) And &HFFFF) \ 256
                 'assign lower byte to Reg(2*i+1)
-                Reg(2 * i + 1) = Registers(i) Mod 256
+                Reg(2 * i + 1) = (Registers(i) And &HFFFF) Mod 256
             Next
             RegisterValue = ""
             For i = 0 To 7

@@ -383,9 +383,9 @@ Public Class clsMR306ModBusCommands
 
     Public Sub R000_Stat_Sens_Async()
         ' Reads two registers in one request; register 0 is the status. If the read fails,
-        ' Registers still holds whatever the last transfer left there, and those values are taken
-        ' as they are.
+        ' nothing changes.
         Me.GetMultiRegister(0, 2)
+        If Me.Result <> WSMBS.Result.SUCCESS Then Exit Sub
         Me.Report_Level = Me.Registers(1)
         Me.Status = Me.Registers(0)
         If Me.Status <> Me.LastStatus Then
@@ -396,6 +396,7 @@ Public Class clsMR306ModBusCommands
     '
     Public Sub R000_Stat_Sens_Rep_Async()
         Me.GetMultiRegister(0, 3)
+        If Me.Result <> WSMBS.Result.SUCCESS Then Exit Sub
         Me.Sens_Level = Me.Registers(2)
         Me.Report_Level = Me.Registers(1)
         Me.Status = Me.Registers(0)
@@ -408,6 +409,7 @@ Public Class clsMR306ModBusCommands
     Public Sub R000_Stat_Sens_Rep_Temp_Async()
         ' Register layout: 0 status, 1 report level, 2 sensor level, 3 temperature.
         Me.GetMultiRegister(0, 4)
+        If Me.Result <> WSMBS.Result.SUCCESS Then Exit Sub
         Me.Sens_Level = Me.Registers(2)
         Me.Report_Level = Me.Registers(1)
         Me.Temperature = Me.Registers(3)
@@ -421,6 +423,7 @@ Public Class clsMR306ModBusCommands
     Public Sub R040_ErrorCounts()
         '
         Me.GetMultiRegister(MoBs.R040_Errors, 24)
+        If Me.Result <> WSMBS.Result.SUCCESS Then Exit Sub
         ' MoBs.R040_Errors is decimal 64, that is &H40. The 24 counters are read in one request,
         ' one per entry of lstStatus.
         StatusRefreshList(Me.Registers, 24)
@@ -630,10 +633,10 @@ Public Class clsMR306ModBusCommands
     Public ReadOnly Property R334_EEBitFields() As Boolean
         Get
             Me.GetSingleRegister(MoBs.R334_BitField)
-            ' CBool("0") is False and any other number is True, so this only tells whether any bit
-            ' is set; the bits are listed in Reg334Mask. After a failed read RcvString is "err",
-            ' which throws InvalidCastException here.
-            Return CBool(Me.RcvString)
+            ' 0 is False and any other number is True, so this only tells whether any bit is set;
+            ' the bits are listed in Reg334Mask. After a failed read RcvString is "err", which
+            ' gives False.
+            Return Val(Me.RcvString) <> 0
         End Get
     End Property
 
@@ -1053,6 +1056,8 @@ Public Class clsMR306ModBusCommands
     End Property
 
     Private Sub AccessError(ByVal ex As Exception)
+        ' The call that threw never set Result, so it is set to a failure here.
+        Me.Result = WSMBS.Result.ISCLOSED
         If Me.WSMBS1 Is Nothing Then
             Me.iIsConnected = False
         End If
@@ -1083,15 +1088,14 @@ Public Class clsMR306ModBusCommands
     '
     Private Function ComIsBusy() As Boolean
         ' Polls ComActive every 5 ms for at most 100 rounds, about half a second. It reports busy
-        ' once more than 95 rounds have passed, so a flag released during the last four rounds
-        ' still counts as busy and the caller drops its request.
+        ' when the flag is still set after that, and the caller drops its request.
         Dim I As Integer
         While Me.ComActive And I < 100
             I += 1
             Threading.Thread.Sleep(5)     ' Give some time
         End While
         '
-        If I > 95 Then
+        If Me.ComActive Then
             Return True
         End If
         Return False
@@ -1129,8 +1133,8 @@ Public Class clsMR306ModBusCommands
             For k = 0 To 3
                 ' Four registers give eight bytes, high byte first from each register. Example: a
                 ' register holding &H4142 yields byte &H41, then &H42.
-                RegList(k * 2) = Registers(k) \ 256
-                RegList(1 + k * 2) = Registers(k) Mod 256
+                RegList(k * 2) = (Registers(k) And &HFFFF) \ 256
+                RegList(1 + k * 2) = (Registers(k) And &HFFFF) Mod 256
             Next
             '
             ' Convert to ASCIII
@@ -1316,16 +1320,21 @@ Public Class clsMR306ModBusCommands
     ' =========================================================================
     Private Sub GetMultiRegister(ByVal RegAddress As UShort, ByVal NumberRegisters As UShort)
         If Not PortAvailable() Then Exit Sub  ' No port, don't report or timeout
+        ' While another transfer holds the bus, nothing is read and Result tells the callers so.
+        If ComIsBusy() Then
+            Me.Result = WSMBS.Result.RESPONSE_TIMEOUT
+            Exit Sub
+        End If
         '
         ' ==========================================
         '  Get Register Value
         ' ==========================================
         Try
-            ' Unlike the other transfers, this neither waits on nor sets ComActive and never calls
+            ' Unlike the other transfers, this does not set ComActive and never calls
             ' ComAnalysis. On failure RcvString and Timeout stay as they were, and no SendString
-            ' or ReceiveString event fires; only AckNack reports the outcome. Data lands in the
-            ' shared Registers buffer from index 0, so NumberRegisters must stay within its 126
-            ' slots.
+            ' or ReceiveString event fires; only AckNack reports the outcome, and the callers
+            ' check Result. Data lands in the shared Registers buffer from index 0, so
+            ' NumberRegisters must stay within its 126 slots.
             Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, NumberRegisters, Registers)
         Catch ex As Exception
             AccessError(ex)
@@ -1371,16 +1380,17 @@ Public Class clsMR306ModBusCommands
     '
     Public Sub WriteCmd(ByVal Cmd As clsCommands)
         '
-        If Cmd.Access = clsCommands.Mode.ReadWrite Or Cmd.Access = clsCommands.Mode.WrtOnly Then
+        If Cmd.Cmd.StartsWith("FC5") Then
+            ' The function commands (FC51 to FC56) set their coil.
+            Me.SendSingleCoil(CUShort(Cmd.Register), True)
+        ElseIf Cmd.Access = clsCommands.Mode.ReadWrite Or Cmd.Access = clsCommands.Mode.WrtOnly Then
             ' Find out how many registers to write
             ' Skip texts and versions (1024,1028, 1032)
             If CDbl(Cmd.Register) < MoBs.R400_DeviceName Then
                 ' Register holds text such as "&H209"; the Visual Basic conversions read the &H
                 ' prefix, giving 521. Everything from &H400 up is skipped, which includes R408.
-                ' Write-only entries are sent here as holding-register writes to their number, so
-                ' FC51 to FC56 go to registers 1 to 6, not as coils. Value starts as "?", which
-                ' CType cannot convert, so writing an entry whose Value was never set throws
-                ' InvalidCastException.
+                ' Value starts as "?", which CType cannot convert, so writing an entry whose Value
+                ' was never set throws InvalidCastException.
                 If Cmd.RegCount = 1 Then
                     Me.SendSingleRegister(CType(Cmd.Register, Short), CType(Cmd.Value, Short))
                 ElseIf Cmd.RegCount = 2 Then

@@ -122,6 +122,8 @@ Public Class clsMR310ModBusCommands
     ''' </summary>
     Public Sub InitPort(ByVal PortName As String)
 
+        ' A port opened by an earlier InitPort is closed first, so it can be opened again.
+        If WSMBS1 IsNot Nothing Then WSMBS1.Close()
         WSMBS1 = New WSMBS.WSMBSControl
         WSMBS1.BaudRate = iBaudrate
         WSMBS1.PortName = PortName
@@ -390,8 +392,8 @@ Public Class clsMR310ModBusCommands
     Public Property Resolution() As String
         Get
             GetSingleRegister(272)
-            ' Caches the slit count used for EncRPM in EncoderPeriod.
-            NumSlits = Registers(0)
+            ' Caches the slit count used for EncRPM in EncoderPeriod; a failed read keeps it.
+            If Result = WSMBS.Result.SUCCESS Then NumSlits = Registers(0)
             Return RcvString
         End Get
         Set(ByVal value As String)
@@ -702,8 +704,8 @@ Public Class clsMR310ModBusCommands
 
         If Result = WSMBS.Result.SUCCESS Then
             For x As Integer = 0 To 3
-                resultBytes(x * 2) = CType((Registers(x) \ 256), Byte)
-                resultBytes(x * 2 + 1) = CType((Registers(x) Mod 256), Byte)
+                resultBytes(x * 2) = CType(((Registers(x) And &HFFFF) \ 256), Byte)
+                resultBytes(x * 2 + 1) = CType(((Registers(x) And &HFFFF) Mod 256), Byte)
             Next
 
             RegisterValue = ""

@@ -100,7 +100,7 @@ Public Class clsMR310ModBusUniversal
                 ' A name shorter than five characters, including "err" after a failed read, makes
                 ' Substring throw, and that is reported as a failed connection. Any other name
                 ' leaves Connected and ConnectionString as they were.
-                If DeviceName.Substring(0, 5) = "MR320" Or DeviceName.Substring(0, 5) = "MR302" Then
+                If DeviceName.Substring(0, 5) = "MR320" Or DeviceName.Substring(0, 5) = "MR310" Then
                     Dim T As String = Version.ToString
                     ' VersionLevel is set only when the device name matches; otherwise GetVersion
                     ' keeps its previous value.
@@ -729,6 +729,7 @@ Public Class clsMR310ModBusUniversal
                 IsISOCommand = True
                 SendDoubleRegister(Convert.ToUInt16(RegAddr, 16), CInt(Val(Cmd)))
             Case DataID.ISOWriteHoldingReg4
+                IsISOCommand = True
                 SendQuadRegister(Convert.ToUInt16(RegAddr, 16), CLng(Val(Cmd)))
             ' These IDs, and any read ID, send nothing.
             Case DataID.WriteDiscrete
@@ -783,10 +784,9 @@ Public Class clsMR310ModBusUniversal
             Dim i As Integer
             For i = 0 To 3
                 ' Each register gives its high byte and then its low byte, so 4 registers make 8
-                ' characters. Any negative register, meaning a high byte of &H80 or more, makes
-                ' CByte raise OverflowException.
-                RegConv(i * 2) = CByte(Registers(i) \ 256)
-                RegConv((i * 2) + 1) = CByte(Registers(i) Mod 256)
+                ' characters. A negative register is taken as its unsigned value.
+                RegConv(i * 2) = CByte((Registers(i) And &HFFFF) \ 256)
+                RegConv((i * 2) + 1) = CByte((Registers(i) And &HFFFF) Mod 256)
             Next
             RegisterValue = ""
             For i = 0 To 7
@@ -826,6 +826,13 @@ Public Class clsMR310ModBusUniversal
             ' Clearing the first four registers makes minMaxReadings return 0 for every value
             ' after a failed read.
             Array.Clear(Registers, 0, 4)
+        Else
+            ' The four registers, high word first, make one 64-bit value.
+            RegConv.RL0 = Registers(0)
+            RegConv.RL1 = Registers(1)
+            RegConv.RL2 = Registers(2)
+            RegConv.RL3 = Registers(3)
+            RcvString = RegConv.lngCount.ToString
         End If
         ComAnalysis(Result)
     End Sub
@@ -904,11 +911,10 @@ Public Class clsMR310ModBusUniversal
         Registers(2) = RegConv.RL2
         Registers(3) = RegConv.RL3
         If IsISOCommand Then
-            Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 2, Registers, CByte(1))
+            Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 4, Registers, CByte(1))
         Else
-            Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 2, Registers)
+            Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 4, Registers)
         End If
-        Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 2, Registers)
         ComAnalysis(Result)
     End Sub
     Private Sub SendSingleAction(ByVal RegAddress As UInt16, ByVal CoilState As Boolean)

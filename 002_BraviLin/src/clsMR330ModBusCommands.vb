@@ -244,7 +244,7 @@ Public Class clsMR330ModBusCommands
     Public Function IsUnitReady() As Boolean
         Timeout = False
         GetSingleRegister(0)
-        If R400_DeviceName.Substring(0, 2) = "MR" Then
+        If Left(R400_DeviceName, 2) = "MR" Then
             iIsConnected = Result = Result.SUCCESS
         Else
             iIsConnected = False
@@ -282,6 +282,8 @@ Public Class clsMR330ModBusCommands
     End Enum
 
     Private Sub AccessError(ByVal ex As Exception)
+        ' The call that threw never set Result, so it is set to a failure here.
+        Result = Result.ISCLOSED
         If WSMBS1 Is Nothing Then iIsConnected = False
         RaiseEvent Disconnected()
 
@@ -308,7 +310,7 @@ Public Class clsMR330ModBusCommands
             Threading.Thread.Sleep(5)
             Timer += 1
         End While
-        If Timer > 95 Then
+        If ComActive Then
             Return True
         Else
             Return False
@@ -338,8 +340,8 @@ Public Class clsMR330ModBusCommands
 
 
             For Reg = 0 To 3
-                RegisterBytes(Reg * 2) = Registers(Reg) \ 256
-                RegisterBytes(Reg * 2 + 1) = Registers(Reg) Mod 256
+                RegisterBytes(Reg * 2) = (Registers(Reg) And &HFFFF) \ 256
+                RegisterBytes(Reg * 2 + 1) = (Registers(Reg) And &HFFFF) Mod 256
             Next
             RegisterValue = ""
             For Reg = 0 To 7
@@ -504,7 +506,10 @@ Public Class clsMR330ModBusCommands
     End Sub
 
     Public Sub WriteCmd(ByVal Cmd As clsCommands)
-        If Cmd.Access = clsCommands.Mode.ReadWrite Or Cmd.Access = clsCommands.Mode.WrtOnly Then
+        ' The function commands (FC51 to FC57) set their coil; the other entries are registers.
+        If Cmd.Cmd.StartsWith("FC5") Then
+            SendSingleCoil(CUShort(Cmd.Register), True)
+        ElseIf Cmd.Access = clsCommands.Mode.ReadWrite Or Cmd.Access = clsCommands.Mode.WrtOnly Then
             If Cmd.Register < 1024 Then
                 If Cmd.RegCount = 1 Then
                     SendSingleRegister(CShort(Cmd.Register), Cmd.Value)
@@ -1340,6 +1345,7 @@ Public Class clsMR330ModBusCommands
     End Property
     Public Sub R000_Pos_Stat_Async()
         GetMultiRegister(&H0S, 3)
+        If Result <> Result.SUCCESS Then Exit Sub
         RegConv.R0 = Registers(1)
         RegConv.R1 = Registers(2)
         RegValue = RegConv.Count
@@ -1352,6 +1358,7 @@ Public Class clsMR330ModBusCommands
 
     Public Sub R000_Pos_Stat_Lvl_Async()
         GetMultiRegister(&H0S, 6)
+        If Result <> Result.SUCCESS Then Exit Sub
         RegConv.R0 = Registers(1)
         RegConv.R1 = Registers(2)
         RegValue = RegConv.Count
@@ -1370,6 +1377,7 @@ Public Class clsMR330ModBusCommands
 
     Public Sub R040_ErrorCounts()
         GetMultiRegister(&H40S, 24)
+        If Result <> Result.SUCCESS Then Exit Sub
         StatusRefreshList(Registers, 24)
     End Sub
     Public Property R100_PositionSet As String
@@ -1390,7 +1398,7 @@ Public Class clsMR330ModBusCommands
     Public ReadOnly Property R003_PositionAngle As String
         Get
             GetDoubleRegister(&H3S)
-            RcvString = (RegValue / 100).ToString("0.00")
+            If Result = Result.SUCCESS Then RcvString = (RegValue / 100).ToString("0.00")
             Return RcvString
         End Get
     End Property

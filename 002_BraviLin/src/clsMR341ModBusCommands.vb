@@ -492,10 +492,11 @@ Public Class clsMR341ModBusCommands
     ''' </summary>
     Public Sub R001_AngleAsync()
         Dim Val As Int32 = CInt(Angle)
-        Int32.TryParse(R001_Angle, Val)
+        ' A failed read ("err") keeps the previous value.
+        If Not Int32.TryParse(R001_Angle, Val) Then Val = CInt(Angle)
         Angle = Val ' Tricky, we take double!
         Val = Status
-        Int32.TryParse(R000_SystemStatus, Val)
+        If Not Int32.TryParse(R000_SystemStatus, Val) Then Val = Status
         Status = Val
         If Status <> LastStatus Then
             RaiseEvent StatusChanged(Status)
@@ -540,6 +541,7 @@ Public Class clsMR341ModBusCommands
     ''' </summary>
     Public Sub R000_Pos_Stat_Async()
         GetMultiRegister(0, 2)
+        If Result <> WSMBS.Result.Success Then Exit Sub
         Status = Me.Registers(0)
         Angle = Me.Registers(1)
         If Status <> LastStatus Then
@@ -552,6 +554,7 @@ Public Class clsMR341ModBusCommands
     ''' </summary>
     Public Sub R000_Stat_Angle_Lvl_Async()
         GetMultiRegister(0, 3)
+        If Result <> WSMBS.Result.Success Then Exit Sub
         Status = Me.Registers(0)
         Angle = Me.Registers(1)
         AmplitudeLevel = Me.Registers(2)
@@ -566,6 +569,7 @@ Public Class clsMR341ModBusCommands
     ''' </summary>
     Public Sub R000_Stat_Angle_Lvl_Pos_Async()
         GetMultiRegister(0, 4)
+        If Result <> WSMBS.Result.Success Then Exit Sub
         Status = Me.Registers(0)
         Angle = Me.Registers(1)
         AmplitudeLevel = Me.Registers(2)
@@ -582,6 +586,7 @@ Public Class clsMR341ModBusCommands
     ''' </summary>
     Public Sub R040_ErrorCounts()
         GetMultiRegister(&H40, 16)
+        If Result <> WSMBS.Result.Success Then Exit Sub
         Me.StatusRefreshList(Me.Registers, 16)
 
         'Cant parse a set of bits, however the array will have the info.
@@ -1185,6 +1190,8 @@ Public Class clsMR341ModBusCommands
     ''' call that threw.
     ''' </summary>
     Private Sub AccessError(ByVal ex As System.Exception)
+        ' The call that threw never set Result, so it is set to a failure here.
+        Result = WSMBS.Result.ISCLOSED
         If WSMBS1 Is Nothing Then Me.iIsConnected = False
         RaiseEvent Disconnected()
     End Sub
@@ -1210,7 +1217,7 @@ Public Class clsMR341ModBusCommands
     End Function
     ''' <summary>
     ''' Polls ComActive up to 100 times at 5 ms, so a new transfer waits about half a second for the
-    ''' previous one. The result is True whenever more than 95 polls were needed. Callers then
+    ''' previous one. The result is True when the flag is still set after that. Callers then
     ''' return without any transfer, leaving Result, RcvString and Registers as the last transfer
     ''' left them.
     ''' </summary>
@@ -1220,7 +1227,7 @@ Public Class clsMR341ModBusCommands
             i = i + 1
             System.Threading.Thread.Sleep(5)
         Loop
-        If i > 95 Then
+        If Me.ComActive Then
             Return (True) 'Coms eth timed out or was hung at last activity
         Else
             Return (False) ' Coms is allowed to proceed
@@ -1407,7 +1414,7 @@ Public Class clsMR341ModBusCommands
 
         ' This method neither waits on nor sets ComActive, and it does not call ComAnalysis.
         ' RcvString and Timeout stay unchanged and no SendString or ReceiveString event is raised.
-        ' Its callers read Registers whatever Result was.
+        ' Its callers read Registers only when Result is Success.
         If Me.PortAvailable = False Then Exit Sub
         Try
             Result = WSMBS1.ReadHoldingRegisters(Me.DeviceAddress, RegAddress, NumberRegisters, Me.Registers)

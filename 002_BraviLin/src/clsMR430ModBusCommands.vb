@@ -416,6 +416,7 @@ Public Class clsMR430ModBusCommands
     ''' </summary>
     Public Sub R000_Pos_Stat_Async()           'Reads status and position at one go
         GetMultiRegister(&H0, 3)
+        If Result <> Result.SUCCESS Then Exit Sub
         ' The high word goes to R0. Example: Registers(1)=1 and Registers(2)=0 give 65536.
         RegConv.R0 = Registers(1)               'Postion
         RegConv.R1 = Registers(2)
@@ -431,6 +432,7 @@ Public Class clsMR430ModBusCommands
     End Sub
     Public Sub R000_Pos_Stat_Lvl_Async()           'Reads status and position at one go
         GetMultiRegister(&H0, 6)
+        If Result <> Result.SUCCESS Then Exit Sub
         RegConv.R0 = Registers(1)               'Position
         RegConv.R1 = Registers(2)
         RegValue = RegConv.Count
@@ -454,6 +456,7 @@ Public Class clsMR430ModBusCommands
     ''' </summary>
     Public Sub R040_ErrorCounts()           'Reads error counts 
         GetMultiRegister(&H40, 24)
+        If Result <> Result.SUCCESS Then Exit Sub
         StatusRefreshList(Registers, 24)
     End Sub
 
@@ -478,8 +481,9 @@ Public Class clsMR430ModBusCommands
     Public ReadOnly Property R003_PositionAngle() As String
         Get
             GetDoubleRegister(&H3)
-            ' RegValue holds the pair just combined, in hundredths, so 9000 becomes "90.00".
-            RcvString = (RegValue / 100).ToString("0.00")
+            ' RegValue holds the pair just combined, in hundredths, so 9000 becomes "90.00". A
+            ' failed read returns "err".
+            If Result = Result.SUCCESS Then RcvString = (RegValue / 100).ToString("0.00")
             Return RcvString
         End Get
     End Property
@@ -638,8 +642,9 @@ Public Class clsMR430ModBusCommands
     Public ReadOnly Property R334_EEBitFields() As Boolean
         Get
             GetSingleRegister(&H334)
-            ' All bits are folded into one flag, so any nonzero register value gives True.
-            Return CBool(RcvString)
+            ' All bits are folded into one flag, so any nonzero register value gives True; a
+            ' failed read ("err") gives False.
+            Return Val(RcvString) <> 0
         End Get
     End Property
 
@@ -1237,6 +1242,8 @@ Public Class clsMR430ModBusCommands
     Private Sub AccessError(ByVal ex As Exception)
         ' Disconnected is raised on any exception. IsConnected is cleared only when no control
         ' exists.
+        ' The call that threw never set Result, so it is set to a failure here.
+        Result = Result.ISCLOSED
         If WSMBS1 Is Nothing Then
             iIsConnected = False
         End If
@@ -1273,8 +1280,7 @@ Public Class clsMR430ModBusCommands
     End Function
     ''' <summary>
     ''' ComActive is the only guard against overlapping transactions. This polls every 5 ms, up to
-    ''' 100 times (about 500 ms). It reports busy when more than 95 polls ran, which includes a port
-    ''' that freed up during the last few polls.
+    ''' 100 times (about 500 ms). It reports busy when the flag is still set after that.
     ''' </summary>
     Private Function ComIsBusy() As Boolean
         Dim Cntr As Integer = 0
@@ -1282,7 +1288,7 @@ Public Class clsMR430ModBusCommands
             Threading.Thread.Sleep(5)
             Cntr += 1
         End While
-        If Cntr > 95 Then
+        If ComActive Then
             Return True
         Else
             Return False
@@ -1474,7 +1480,10 @@ Public Class clsMR430ModBusCommands
     ''' two registers; other counts send nothing.
     ''' </summary>
     Public Sub WriteCmd(ByVal Cmd As clsCommands)
-        If Cmd.Access = clsCommands.Mode.ReadWrite Or Cmd.Access = clsCommands.Mode.WrtOnly Then
+        ' The function commands (FC5x) set their coil; the other entries are registers.
+        If Cmd.Cmd.StartsWith("FC5") Then
+            SendSingleCoil(CUShort(Cmd.Register), True)
+        ElseIf Cmd.Access = clsCommands.Mode.ReadWrite Or Cmd.Access = clsCommands.Mode.WrtOnly Then
             If Cmd.Register < &H400 Then
                 If Cmd.RegCount = 1 Then
                     SendSingleRegister(CShort(Cmd.Register), CShort(Cmd.Value))
