@@ -38,14 +38,16 @@ Public Class Zappy400EncoderTests
             Assert.True(e.Visible)
             Assert.Equal(20, Table.Rows.Count)
 
-            e.dgParams.CurrentCell = New DataGridCell(0, 6)
+            Assert.Equal(6, e.dgParams.CurrentCell.ColumnNumber)           ' the cursor starts in Value
+            e.dgParams.CurrentCell = New DataGridCell(1, 6)
             Assert.Equal("This Field is Read Only!", ErrorShown(e).Text)
-            Assert.Equal(30, ErrorShown(e).Top)
+            Assert.Equal(1 * 22 + 30, ErrorShown(e).Top)
 
             Assert.Equal("", Enter(e, 5, "0"))                      ' 0 passes outside Min..Max
             Assert.Equal("", Enter(e, 10, "1"))                     ' so does 1 for a Filter
             Assert.Equal("Number is outside legal range", Enter(e, 10, "0"))
             Assert.Equal("Number is outside legal range", Enter(e, 6, "999"))
+            Assert.Equal("Number is outside legal range", Enter(e, 6, "5a"))
 
             Enter(e, 8, "2")
             Enter(e, 11, "1")

@@ -24,10 +24,14 @@ Public Class Zappy400OperateTests
             Assert.Equal("STOP", g.btnStartLog.Text)
             Assert.False(g.gbGraphSettings.Enabled)
             Dim points As DataPointCollection = g.Chart1.Series(0).Points
+            Dim started As DateTime = Now
+            Pump(Function() Now > started.AddSeconds(1.7))               ' the first sample is due at 2 s
+            Assert.Equal(1, points.Count)                              ' the readout between samples logs nothing
             Assert.True(Pump(Function() points.Count >= 3))
             Assert.Equal(12345.0, points(points.Count - 1).YValues(0))
             g.btnStartLog.PerformClick()
             Assert.Equal("START", g.btnStartLog.Text)
+            Assert.True(g.TimerGraph.Enabled)                          ' the readout goes on while visible
 
             GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g.LinkLabel1, {New LinkLabelLinkClickedEventArgs(g.LinkLabel1.Links(0))})
             Assert.StartsWith("Position Measurement Data", Clipboard.GetText)
@@ -35,14 +39,35 @@ Public Class Zappy400OperateTests
 
             g.btnClear.PerformClick()
             Assert.Equal(1, points.Count)
+            ' A full window drops one label step: 240 samples of 0.25 s.
+            While points.Count < 2399
+                points.AddY(0)
+            End While
+            g.btnStartLog.PerformClick()
+            Assert.True(Pump(Function() points.Count < 2399))
+            Assert.Equal(2160, points.Count)
+            g.btnStartLog.PerformClick()
             g.raSpeed.Checked = True
             Assert.Equal("Speed", g.Chart1.Titles("MainTitle").Text)
 
+            g.txtEncoderCount.Text = "abc"
+            g.btnReset.PerformClick()                                  ' no number: nothing is sent
             g.txtEncoderCount.Text = "500"
             g.btnReset.PerformClick()
             Assert.True(unit.Saw("reg 2 = 500"))
             Assert.Equal("500", g.Chart1.Titles("Count").Text)
             f.Dispose()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OperateShowsWithNoUnitSet()
+        Using host As New Form
+            Dim g As New uctrlGraph With {.Visible = False}
+            host.Controls.Add(g)
+            host.Show()
+            g.Visible = True
+            Assert.True(g.Visible)
         End Using
     End Sub
 End Class

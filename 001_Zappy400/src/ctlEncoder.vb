@@ -164,7 +164,8 @@ Partial Public Class ctlEncoder
 
             If Char.IsNumber(mystring.Chars(0)) Or mystring.Chars(0) = "-" Then
                 Dim myvalue As Double
-                myvalue = Convert.ToDouble(mystring)
+                ' Text such as "5a" is not a number and fails the check.
+                If Not Double.TryParse(mystring, myvalue) Then Return False
 
                 If (myvalue >= myMinValue And myvalue <= myMaxValue) Or myvalue = myspecialvalue Then
 
@@ -224,7 +225,7 @@ Partial Public Class ctlEncoder
             Version = MR310.Version
         End If
 
-        dgParams.CurrentCell = New DataGridCell(0, 5)
+        dgParams.CurrentCell = New DataGridCell(0, 6)
         dgParams.InitChecking = True
         statbar.Visible = False
         AutoScroll = False

@@ -494,6 +494,7 @@ Public Class uctrlDiagnostics_FA
                 Next
                 MyFileWriter.Close()
             Catch ex As Exception
+                If fs IsNot Nothing Then fs.Close()
                 Call MessageBox.Show("File by Name " + FileName + " was not saved", "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         End If

@@ -59,15 +59,15 @@ Public Class uctrlGraph
                 ' dropped from the front and the labels advance by one label step of LogTime/10
                 ' seconds. For example, at 600 s and a 1 s interval that step is 60 s.
                 If Series1.Points.Count >= Chart1.ChartAreas(0).AxisX.Maximum Then
-                    ' The bounds are inclusive, so Interval + 1 points are removed.
-                    For I As Integer = 0 To CInt(Chart1.ChartAreas(0).AxisX.Interval)
+                    ' Interval points, one label step, are removed.
+                    For I As Integer = 1 To CInt(Chart1.ChartAreas(0).AxisX.Interval)
                         Series1.Points.RemoveAt(0)
                     Next
                     XAxisOffset += XAxisLabelInterval
                     MakeXAxisLabels(XAxisOffset)
                 End If
-                Chart1.ResumeLayout()
             End If
+            Chart1.ResumeLayout()
         End If
     End Sub
 
@@ -89,7 +89,8 @@ Public Class uctrlGraph
         If MR310 Is Nothing Then
             Exit Sub
         End If
-        TimerGraph.Enabled = False
+        ' The timer keeps the readout going while the control is visible.
+        TimerGraph.Enabled = Visible
         MR310.ReportErrors = True
         btnStartLog.Text = "START"
         btnStartLog.BackColor = Color.Green
@@ -100,8 +101,8 @@ Public Class uctrlGraph
 
     Private Sub OperateScreen_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         If Me.Visible Then
-            lblUnitID.Text = "Modbus Device Address: " & MR310.DeviceAddress
             If MR310 IsNot Nothing Then
+                lblUnitID.Text = "Modbus Device Address: " & MR310.DeviceAddress
                 Dim T1 As Integer = MR310.EncoderCount
                 Chart1.Titles("Count").Text = T1.ToString
             End If
@@ -122,7 +123,7 @@ Public Class uctrlGraph
         If Acquiring = True And Now >= PointTimer Then
             Dim PositionCount As Double
             If raPosition.Checked Then
-                PositionCount = MR310.EncoderCount
+                PositionCount = Val(MR310.EncoderCount)
             ElseIf raSpeed.Checked Then
                 PositionCount = MR310.RPM
             End If
@@ -131,16 +132,17 @@ Public Class uctrlGraph
         Else
             ' Static keeps the counter across ticks. The branch reads the device on every fifth
             ' 250 ms tick, about every 1.25 s. It runs whenever no sample is due, including
-            ' between samples while logging.
+            ' between samples while logging, and then only updates the readout.
             Static TimerBelow4sec As Integer
             If TimerBelow4sec >= 4 Then
                 Dim PositionCount As Double
                 If raPosition.Checked Then
-                    PositionCount = MR310.EncoderCount
+                    ' A unit that does not answer gives "err", read as 0.
+                    PositionCount = Val(MR310.EncoderCount)
                 ElseIf raSpeed.Checked Then
                     PositionCount = MR310.RPM
                 End If
-                DisplayPosition(PositionCount)
+                Chart1.Titles("Count").Text = PositionCount.ToString.PadLeft(4)
                 TimerBelow4sec = 0
             Else
                 TimerBelow4sec += 1
@@ -364,9 +366,9 @@ Public Class uctrlGraph
 
     Private Sub btnReset_Click(sender As Object, e As EventArgs) Handles btnReset.Click
         If MR310 IsNot Nothing Then
-            ' The text is converted implicitly, and non-numeric text raises an exception. The
-            ' count is then read back so the title shows the device's value.
-            MR310.EncoderCount = txtEncoderCount.Text
+            ' Only a number is sent; empty or other text sends nothing. The count is then read
+            ' back so the title shows the device's value.
+            If IsNumeric(txtEncoderCount.Text) Then MR310.EncoderCount = txtEncoderCount.Text
             Dim T1 As Integer = MR310.EncoderCount
             Chart1.Titles("Count").Text = T1.ToString
         End If
