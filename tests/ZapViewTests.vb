@@ -25,8 +25,9 @@ Public Class ZapViewTests
             Assert.Contains("Serial Number: 4711", lines)
             Assert.Contains("&H200,     1,  R200_VoltageMode", lines)
 
-            ' A changed value is written; an unknown register and a value that is no number are not.
-            IO.File.WriteAllLines(file, lines.Select(Function(l) l.Replace("&H200,     1,", "&H200,     3,").Replace("&H204,     1,", "&H204,   abc,")).Concat({"&H7FF,     9,  none"}))
+            ' A changed value is written; a heading, an unknown register and a value that is no
+            ' number are not.
+            IO.File.WriteAllLines(file, lines.Select(Function(l) l.Replace("<begin> ", "<begin> " & vbCrLf & "Register,Value,Command").Replace("&H200,     1,", "&H200,     3,").Replace("&H204,     1,", "&H204,   abc,")).Concat({"&H7FF,     9,  none"}))
             Dim load As New clsGetParameters
             load.SetMR330 = m
             ChooseFile(file)
@@ -53,6 +54,7 @@ Public Class ZapViewTests
             Assert.DoesNotContain("FC52_SaveEEPROM", text)
             Assert.Matches("EEPROM Init\.+3", text)
             Assert.Contains("   0,10,   0", text)
+            Assert.Contains(" 249,0, 430", text)                       ' a bit at location 499 marks the last bin
             m.Close()
         End Using
         IO.File.Delete(file)
@@ -68,6 +70,7 @@ Public Class ZapViewTests
             AnswerNextDialog(Sub(f)
                                  shown = d.lblConnection.Text
                                  d.cbComPort.SelectedItem = unit.PortName
+                                 d.txtDeviceAddr.Text = "300"          ' no address: the unit's stays
                                  d.btnOpen.PerformClick()
                                  d.OK_Button.PerformClick()
                              End Sub)

@@ -152,10 +152,10 @@ Public Class clsDiagnosticReport
 
                 ' Attempt to center center bits on sensor
                 For Index = 0 To BitTestData.Length - 1
-                    ' Sensor locations are halved into 250 graph bins. For example, location 300
-                    ' marks bin 150, and a video peak of 200 gives a marker height of 80.
+                    ' Sensor locations are halved into 250 graph bins, rounding down. For example,
+                    ' location 300 marks bin 150, and a video peak of 200 gives a marker height of 80.
                     If BitTestData(Index) > 0 And BitTestData(Index) < 500 Then
-                        ScaledGraph(BitTestData(Index) / 2) = (MR330.Act_Video_PeakY / 2) - 20
+                        ScaledGraph(BitTestData(Index) \ 2) = (MR330.Act_Video_PeakY / 2) - 20
 
                     End If
                 Next
@@ -173,6 +173,7 @@ Public Class clsDiagnosticReport
                 StreamWriter.Close()
 
             Catch E
+                If FileStream IsNot Nothing Then FileStream.Close()
                 MessageBox.Show("File by Name " & DataFile & " was not saved", "", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
             System.Threading.Thread.Sleep(200)

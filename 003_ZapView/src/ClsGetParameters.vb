@@ -94,8 +94,9 @@ Public Class clsGetParameters
                         If DataString IsNot Nothing Then
                             Lines = DataString.Split(","c) ' Make CVS list
                             ' Lines without exactly two commas are skipped, such as "12,500" or
-                            ' "12,500,mm,x". The units field is never checked.
-                            If Lines.Length = 3 Then
+                            ' "12,500,mm,x", and so are lines whose first field is not a number.
+                            ' The units field is never checked.
+                            If Lines.Length = 3 AndAlso IsNumeric(Lines(0)) Then
                                 Index = CInt(Lines(0)) ' Get command
                                 Cmd = clsMR330ModBusCommands.clsCommands.FindItem(Index, MR330.ListCommands) ' See if command exists
                                 If Not Cmd Is Nothing Then
@@ -115,6 +116,7 @@ Public Class clsGetParameters
                     StreamReader.Close()
 
                 Catch
+                    If FileStream IsNot Nothing Then FileStream.Close()
                     MessageBox.Show("No File by Name " & FileName & " found!", "", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End Try
             End If

@@ -159,22 +159,20 @@ Public Class MainWindow
         Tasktimer.Stop()
         UcRealTime.chartCode.TimerStop()
         Delay(100)
-        VoltMeter.ShutDown()
-        CurrentMeter.ShutDown()
-        wGauge.Close()
         If MadeChanges = True Then
             Dim winSaveChanges As New StopMadeChanges
             winSaveChanges.Owner = Me
             Dim dr As Boolean? = winSaveChanges.ShowDialog
             Dim result As StopMadeChanges.StopResult = winSaveChanges.Result
-            ' Cancelling restarts polling. The cancel only holds when the SSI display is not
-            ' itself closing; otherwise the close goes ahead.
+            ' Cancelling restarts polling and the chart. The cancel only holds when the SSI
+            ' display is not itself closing; otherwise the close goes ahead.
             If result = StopMadeChanges.StopResult.Cancel Then
-                Tasktimer.Start()
                 If SSIDisplay.IsClosing = False Then
+                    Tasktimer.Start()
+                    If UcRealTime.IsVisible Then UcRealTime.chartCode.TimerStart()
                     e.Cancel = True
+                    Exit Sub
                 End If
-                Exit Sub
             ElseIf result = StopMadeChanges.StopResult.Save Then
                 MR330.FC52_SaveEEPROM()
                 ' Pauses after the EEPROM save command before the port is closed further down.
@@ -184,6 +182,9 @@ Public Class MainWindow
 
         End If
 
+        VoltMeter.ShutDown()
+        CurrentMeter.ShutDown()
+        wGauge.Close()
         If SSIDisplay.IsClosing = False Then SSIDisplay.Close()
 
         ' Factory access is cleared on every exit. The connection values come from MR330, so

@@ -96,12 +96,13 @@ Public Class SSIDisplay
     Private Sub Assignvalues()
         Dim DpointChanged As Boolean
 
-        ' Convert.ToInt32 throws a FormatException on empty or non-numeric text, and nothing here
-        ' catches it.
-        M = Convert.ToInt32(txtM.Text)
-        D = Convert.ToInt32(txtD.Text)
-        P = Convert.ToInt32(txtP.Text)
-        dp = Convert.ToInt32(txtDecimal.Text)
+        ' Val reads empty or non-numeric text as 0. The divisor is kept at 1 or more, whichever box
+        ' applied the values.
+        M = CInt(Val(txtM.Text))
+        If Val(txtD.Text) < 1 Then txtD.Text = "1"
+        D = CInt(Val(txtD.Text))
+        P = CInt(Val(txtP.Text))
+        dp = CInt(Val(txtDecimal.Text))
         sformat = "0"
         If dp > 0 Then
             ' dp=3 gives "0.000".
@@ -201,9 +202,9 @@ Public Class SSIDisplay
     End Sub
     Private Function GetRefCount() As Integer
         Dim value As Double = Val(txtRefValue.Text)
-        ' Turns a display value back into counts. With P=0, dp=1, M=10000, D=22755, a value of 200
-        ' gives 4551.
-        Dim resetnew As Integer = (value - P) / M * D * 10 ^ dp
+        ' Turns a display value back into counts, the inverse of CalcDisplay: the decimal shift
+        ' first, then the offset. With P=0, dp=1, M=10000, D=22755, a value of 200 gives 4551.
+        Dim resetnew As Integer = (value * 10 ^ dp - P) / M * D
         Return resetnew
     End Function
     Public Sub PrepareRefCount()
@@ -262,9 +263,8 @@ Public Class SSIDisplay
     End Sub
     Private Sub txtD_Keydown(sender As Object, e As KeyEventArgs) Handles txtD.KeyDown
         If e.KeyCode = Keys.Enter Then
-            ' This compares strings, not numbers, so "", "0" and "-5" are replaced, and so is
-            ' "05".
-            If txtD.Text < "1" Then txtD.Text = "1"
+            ' Empty text, letters, 0 and negative values are replaced.
+            If Val(txtD.Text) < 1 Then txtD.Text = "1"
             Assignvalues()
             txtP.Focus()
         End If

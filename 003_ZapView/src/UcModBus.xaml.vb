@@ -88,6 +88,7 @@ Partial Public Class UcModBus
         ' from writing back the value just read.
         If (cbBaud.SelectedIndex <> ModComByte) Then
             MR330.R139_ComBaudRate = cbBaud.SelectedIndex
+            ModComByte = cbBaud.SelectedIndex
             Me.btRefreshList.Focus()
         End If
     End Sub

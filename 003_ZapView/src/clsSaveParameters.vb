@@ -94,7 +94,8 @@ Public Class clsSaveParameters
                 sw.Close()
             Catch ex As Exception
                 ' Any failure while writing ends here with a warning, and the method returns
-                ' without rethrowing.
+                ' without rethrowing; the file is closed.
+                If stream IsNot Nothing Then stream.Close()
                 System.Windows.Forms.MessageBox.Show("File by Name " & FileName & " was not saved", "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
             End Try
         End If

@@ -19,7 +19,7 @@ Public Class frmEULA
         ' A missing file leaves the box empty and raises no error.
         If File.Exists(FullFilename) Then
             Dim TR As TextRange = New TextRange(Me.rtbEULA.Document.ContentStart, Me.rtbEULA.Document.ContentEnd)
-            Dim FS As FileStream = New FileStream(FullFilename, FileMode.OpenOrCreate)
+            Dim FS As FileStream = New FileStream(FullFilename, FileMode.Open, FileAccess.Read)
             TR.Load(FS, System.Windows.DataFormats.Rtf)
             FS.Close()
         End If

@@ -16,7 +16,7 @@ Public Class frmSerialPort
             If t = MR330.Baudrate Then cbBaudRate.SelectedItem = t
         Next
         cbComPort.Items.AddRange(IO.Ports.SerialPort.GetPortNames())
-        cbComPort.SelectedItem = 0
+        If cbComPort.Items.Count > 0 Then cbComPort.SelectedIndex = 0
         For Each s As String In cbComPort.Items
             ' The match ignores case, so "com3" selects "COM3".
             If String.Compare(s, MR330.ComPortName, True) = 0 Then cbComPort.SelectedItem = s
@@ -58,8 +58,9 @@ Public Class frmSerialPort
         Dim _comport = CStr(cbComPort.SelectedItem)
         _baudrate = CInt(cbBaudRate.SelectedItem)
         MR330.Initport(_comport, _baudrate)
-        ' Val reads leading digits only, so "12x" gives 12 and "abc" gives 0. CByte throws
-        ' OverflowException above 255.
+        ' Val reads leading digits only, so "12x" gives 12 and "abc" gives 0. An address outside
+        ' 1 to 255 is not taken: the unit's current address stays.
+        If Val(txtDeviceAddr.Text) < 1 Or Val(txtDeviceAddr.Text) > 255 Then txtDeviceAddr.Text = CStr(MR330.DeviceAddress)
         MR330.DeviceAddress = CByte(Val(txtDeviceAddr.Text))
 
         If MR330.IsUnitReady Then

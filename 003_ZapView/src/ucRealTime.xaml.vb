@@ -108,7 +108,8 @@ Public Class ucRealTime
 
     Private Sub btnPairing_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles btnPairing.Click
 
-
+        ' With no device there is nothing to pair, and the chart keeps running.
+        If MR330 Is Nothing Then Exit Sub
         chartCode.TimerStop()
         ' Pairing runs at 500 ms, below the 1000 ms mark that ReadingReady uses to detect the end
         ' of pairing.

@@ -156,7 +156,7 @@ Partial Public Class ucSystemInfo
         txtVersion.Text = "VV.vv"
         txtStatus.Text = 0
         Dim x As Short
-        If MR330.IsConnected Then
+        If MR330 IsNot Nothing AndAlso MR330.IsConnected Then
             txtModel.Text = MR330.R400_DeviceName
             txtSN.Text = MR330.R408_SerialNumber
             txtVersion.Text = MR330.R404_Version

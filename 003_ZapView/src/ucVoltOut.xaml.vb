@@ -153,6 +153,7 @@ Public Class ucVoltOut
 	  ''' </summary>
 	  Private Sub ucSetpoint_GotFocus(sender As Object, e As System.Windows.RoutedEventArgs) Handles MyBase.GotFocus
 		  FillValues()
+		  ShowScale()
 	  End Sub
 
 	  Private Sub txtVoltMode_ReportValue(Value As Integer) Handles txtVoltMode.ReportValue

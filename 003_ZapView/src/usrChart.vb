@@ -50,8 +50,8 @@ Public Class usrChart
     End Sub
 
     Public Sub TimerStart()
-        ' Clears indexes 0 to 248, so the last element of CCDData is left as it was.
-        Array.Clear(CCDData, 0, NumPixels)
+        ' Clears every element of CCDData, 0 to NumPixels.
+        Array.Clear(CCDData, 0, NumPixels + 1)
         Array.Clear(BitTestData, 0, 12)
 
         ' Polling period scales with the baud rate plus 100 ms of margin, e.g. 57600 baud gives
@@ -156,8 +156,8 @@ Public Class usrChart
 
     Public Sub ShowTrace(ByVal TraceData() As Int16)
         If CCDSeries Is Nothing Then Return
-        ' Widens Int16 to Integer and copies NumPixels values; TraceData needs at least that many.
-        Array.Copy(TraceData, CCDData, NumPixels)
+        ' Widens Int16 to Integer and copies all NumPixels + 1 values; TraceData needs that many.
+        Array.Copy(TraceData, CCDData, NumPixels + 1)
         CCDSeries.Points.DataBindY(CCDData)
     End Sub
 
