@@ -50,8 +50,9 @@ Public Class Zappy400OperateTests
             g.raSpeed.Checked = True
             Assert.Equal("Speed", g.Chart1.Titles("MainTitle").Text)
 
-            g.txtEncoderCount.Text = "abc"
-            g.btnReset.PerformClick()                                  ' no number: nothing is sent
+            g.txtEncoderCount.Text = ""
+            g.btnReset.PerformClick()                                  ' an empty box sets 0
+            Assert.Equal("0", g.Chart1.Titles("Count").Text)
             g.txtEncoderCount.Text = "500"
             g.btnReset.PerformClick()
             Assert.True(unit.Saw("reg 2 = 500"))
@@ -67,7 +68,7 @@ Public Class Zappy400OperateTests
             host.Controls.Add(g)
             host.Show()
             g.Visible = True
-            Assert.True(g.Visible)
+            Assert.False(g.TimerGraph.Enabled)                         ' no unit to read
         End Using
     End Sub
 End Class

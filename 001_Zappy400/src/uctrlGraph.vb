@@ -106,9 +106,9 @@ Public Class uctrlGraph
                 Dim T1 As Integer = MR310.EncoderCount
                 Chart1.Titles("Count").Text = T1.ToString
             End If
-            ' The timer runs whenever the control is visible, so the readout refreshes even when
-            ' not logging.
-            TimerGraph.Start()
+            ' The timer runs whenever the control is visible with a unit set, so the readout
+            ' refreshes even when not logging.
+            If MR310 IsNot Nothing Then TimerGraph.Start()
         Else
             StopOperate()
             TimerGraph.Stop()
@@ -366,9 +366,9 @@ Public Class uctrlGraph
 
     Private Sub btnReset_Click(sender As Object, e As EventArgs) Handles btnReset.Click
         If MR310 IsNot Nothing Then
-            ' Only a number is sent; empty or other text sends nothing. The count is then read
-            ' back so the title shows the device's value.
-            If IsNumeric(txtEncoderCount.Text) Then MR310.EncoderCount = txtEncoderCount.Text
+            ' Empty text sends 0, and other text goes through Val. The count is then read back so
+            ' the title shows the device's value.
+            MR310.EncoderCount = txtEncoderCount.Text
             Dim T1 As Integer = MR310.EncoderCount
             Chart1.Titles("Count").Text = T1.ToString
         End If

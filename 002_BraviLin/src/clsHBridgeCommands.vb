@@ -494,8 +494,11 @@ Public Class clsHBridgeCommands
 
     Public ReadOnly Property R002_PositionAngle() As String
         Get
+            ' A busy port skips the read and leaves these two as set here.
+            Result = WSMBS.Result.RESPONSE_TIMEOUT
+            RcvString = "err"
             GetSingleRegister(MoBs.R001_Angle)
-            ' A failed read returns "err" and leaves Angle as it was.
+            ' A failed or skipped read returns "err" and leaves Angle as it was.
             If Result <> WSMBS.Result.Success Then Return (RcvString)
             RcvString = RegValue.ToString("0")
             Angle = RegValue

@@ -1397,6 +1397,9 @@ Public Class clsMR330ModBusCommands
     End Property
     Public ReadOnly Property R003_PositionAngle As String
         Get
+            ' A busy port skips the read and leaves these two as set here.
+            Result = Result.RESPONSE_TIMEOUT
+            RcvString = "err"
             GetDoubleRegister(&H3S)
             If Result = Result.SUCCESS Then RcvString = (RegValue / 100).ToString("0.00")
             Return RcvString

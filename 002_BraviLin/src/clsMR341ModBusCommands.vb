@@ -614,8 +614,11 @@ Public Class clsMR341ModBusCommands
     Public ReadOnly Property R002_PositionAngle() As String
         Get
             ' Reads register 1 whatever the name says, formats RegValue, and also stores it in
-            ' Angle.
+            ' Angle. A failed or busy read returns "err" and leaves Angle as it was.
+            Result = WSMBS.Result.RESPONSE_TIMEOUT
+            RcvString = "err"
             GetSingleRegister(1)
+            If Result <> WSMBS.Result.Success Then Return (RcvString)
             RcvString = RegValue.ToString("0")
             Angle = RegValue
             Return (RcvString)

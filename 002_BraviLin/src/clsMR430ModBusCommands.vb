@@ -480,9 +480,12 @@ Public Class clsMR430ModBusCommands
     End Property
     Public ReadOnly Property R003_PositionAngle() As String
         Get
+            ' A busy port skips the read and leaves these two as set here.
+            Result = Result.RESPONSE_TIMEOUT
+            RcvString = "err"
             GetDoubleRegister(&H3)
             ' RegValue holds the pair just combined, in hundredths, so 9000 becomes "90.00". A
-            ' failed read returns "err".
+            ' failed or skipped read returns "err".
             If Result = Result.SUCCESS Then RcvString = (RegValue / 100).ToString("0.00")
             Return RcvString
         End Get
