@@ -5,7 +5,7 @@ Public Class DialogSerial
         Me.Close()
     End Sub
 
-    Private Sub OK_Button_Click_1(sender As Object, e As EventArgs) Handles OK_Button.Click
+    Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
         ' ShowDialog returns this OK result to the caller as the confirmation.
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()

@@ -21,7 +21,7 @@ Public Class HelpEncoder
     ''' Cancelling the close and hiding keeps the form alive, so later shows skip reloading the
     ''' file.
     ''' </summary>
-    Private Sub HelpDiagnostics_Closing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub HelpEncoder_Closing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         e.Cancel = True
         Me.Visible = False
     End Sub

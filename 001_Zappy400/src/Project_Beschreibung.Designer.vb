@@ -15,7 +15,7 @@ Partial Class Project_Beschreibung
         End If
         MyBase.Dispose(disposing)
     End Sub
-    Friend WithEvents lblCHAPwr As System.Windows.Forms.Label
+    Friend WithEvents lblProjectName As System.Windows.Forms.Label
     Public WithEvents txtProjectName As System.Windows.Forms.TextBox
     Public WithEvents txtEncoderFunction As System.Windows.Forms.TextBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
@@ -33,7 +33,7 @@ Partial Class Project_Beschreibung
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.lblCHAPwr = New System.Windows.Forms.Label()
+        Me.lblProjectName = New System.Windows.Forms.Label()
         Me.txtProjectName = New System.Windows.Forms.TextBox()
         Me.txtEncoderFunction = New System.Windows.Forms.TextBox()
         Me.Label1 = New System.Windows.Forms.Label()
@@ -44,15 +44,15 @@ Partial Class Project_Beschreibung
         Me.Label3 = New System.Windows.Forms.Label()
         Me.SuspendLayout()
         '
-        'lblCHAPwr
+        'lblProjectName
         '
-        Me.lblCHAPwr.Font = New System.Drawing.Font("Microsoft Sans Serif", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.lblCHAPwr.Location = New System.Drawing.Point(64, 96)
-        Me.lblCHAPwr.Name = "lblCHAPwr"
-        Me.lblCHAPwr.Size = New System.Drawing.Size(104, 23)
-        Me.lblCHAPwr.TabIndex = 6
-        Me.lblCHAPwr.Text = "Project Name:"
-        Me.lblCHAPwr.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.lblProjectName.Font = New System.Drawing.Font("Microsoft Sans Serif", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblProjectName.Location = New System.Drawing.Point(64, 96)
+        Me.lblProjectName.Name = "lblProjectName"
+        Me.lblProjectName.Size = New System.Drawing.Size(104, 23)
+        Me.lblProjectName.TabIndex = 6
+        Me.lblProjectName.Text = "Project Name:"
+        Me.lblProjectName.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'txtProjectName
         '
@@ -149,7 +149,7 @@ Partial Class Project_Beschreibung
         Me.Controls.Add(Me.txtEncoderFunction)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.txtProjectName)
-        Me.Controls.Add(Me.lblCHAPwr)
+        Me.Controls.Add(Me.lblProjectName)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.Fixed3D
         Me.Name = "Project_Beschreibung"
         Me.ShowInTaskbar = False

@@ -289,11 +289,11 @@ Partial Public Class ctlEncoder
                 ' every row whose mode is nonzero, so these may appear twice. On reload the
                 ' later line wins.
                 Row = cmdTable.GetCmdTable.Rows(0)
-                w.WriteLine(CStr(Row(0).ToString & "=") & Row(7))
+                w.WriteLine(Row(0).ToString & "=" & Row(7))
                 Row = cmdTable.GetCmdTable.Rows(1)
-                w.WriteLine(CStr(Row(0).ToString & "=") & Row(7))
+                w.WriteLine(Row(0).ToString & "=" & Row(7))
                 Row = cmdTable.GetCmdTable.Rows(2)
-                w.WriteLine(CStr(Row(0).ToString & "=") & Row(7))
+                w.WriteLine(Row(0).ToString & "=" & Row(7))
 
                 For Each Row In cmdTable.GetCmdTable.Rows
                     myCommand = CType(Row(2), clsCommandList.cmdMode)
@@ -466,7 +466,7 @@ Partial Public Class ctlEncoder
 
         'download the Init commandos
         Thread.Sleep(200)
-        MR310.SendCommand(clsMR310ModBusUniversal.DataID.WriteCoil, CStr(2), CStr(1))
+        MR310.SendCommand(clsMR310ModBusUniversal.DataID.WriteCoil, "2", "1")
 
     End Sub
 
@@ -475,7 +475,7 @@ Partial Public Class ctlEncoder
         ByVal e As System.EventArgs) Handles btnRestoreDefault.Click
         ' The button stays disabled while the reset and the blocking read-back run.
         btnRestoreDefault.Enabled = False
-        MR310.SendCommand(clsMR310ModBusUniversal.DataID.WriteCoil, CStr(4), CStr(1))
+        MR310.SendCommand(clsMR310ModBusUniversal.DataID.WriteCoil, "4", "1")
         ' The device gets 1 s after the reset before its defaults are read back.
         Thread.Sleep(1000)
         UpLoadParameters()

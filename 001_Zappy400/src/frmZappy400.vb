@@ -88,7 +88,7 @@ Public Class frmZappy400
     ''' cleared first so the worker builds a fresh connection. The button stays disabled until
     ''' FinalizeInitialize, so RunWorkerAsync is not called again while the worker is still busy.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConnect.Click
+    Private Sub btnConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConnect.Click
         If btnConnect.Text = "CONNECT" Then
             If Not CheckSerialPort() Then Exit Sub
             MR310 = Nothing
@@ -468,7 +468,7 @@ Public Class frmZappy400
     ''' text is split on spaces, so "00 - Common" gives "00" and "129" gives 129. An address of 0 is
     ''' stored as 234. The list index is saved so the RS422 list can restore the selection.
     ''' </summary>
-    Private Sub cbSerialAddr_SelectedIndexChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbSerialAddr.SelectedIndexChanged
+    Private Sub cbSerialAddr_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbSerialAddr.SelectedIndexChanged
         Dim ls(2) As String
         ls(0) = cbSerialAddr.Text.TrimStart(" -.")
         System.Diagnostics.Debug.WriteLine(ls(0))

@@ -262,7 +262,7 @@ Public Class uctrlDiagnostics_FA
 
     '           ====================  End of Receiver Diagnostic Routines ===========================
 
-    Private Sub btnVoltageCheck_Click_1(sender As System.Object, e As System.EventArgs) Handles btnVoltageCheck.Click
+    Private Sub btnVoltageCheck_Click(sender As System.Object, e As System.EventArgs) Handles btnVoltageCheck.Click
         txtREF25V.Clear()
         txtPWR5V.Clear()
         txtPWR12V.Clear()
@@ -587,7 +587,7 @@ Public Class uctrlDiagnostics_FA
     ''' Each change of the offset slider (0..128) is written to the device at once, without
     ''' switching the operating mode.
     ''' </summary>
-    Private Sub TrackBar1_Scroll(sender As System.Object, e As System.EventArgs) Handles tbarOffset.ValueChanged
+    Private Sub tbarOffset_ValueChanged(sender As System.Object, e As System.EventArgs) Handles tbarOffset.ValueChanged
         If MR310 Is Nothing Then Exit Sub
         If Not MR310.ok Then Exit Sub
         MR310.PotMeterSpare = tbarOffset.Value.ToString
@@ -627,7 +627,7 @@ Public Class uctrlDiagnostics_FA
         End If
 
         ' The slider is inverted relative to the device: slider 127 sends 0, slider 0 sends 127.
-        MR310.PotMeterPowerA = (127 - Val(tbarCHA.Value)).ToString
+        MR310.PotMeterPowerA = (127 - tbarCHA.Value).ToString
     End Sub
 
     Private Sub tbarCHB_Scroll(sender As Object, e As System.EventArgs) Handles tbarCHB.ValueChanged
@@ -638,6 +638,6 @@ Public Class uctrlDiagnostics_FA
             btnResetMode.Visible = True
             MR310.OperatingMode = 2                                             'DAC Output Mode
         End If
-        MR310.PotMeterPowerB = (127 - Val(tbarCHB.Value)).ToString
+        MR310.PotMeterPowerB = (127 - tbarCHB.Value).ToString
     End Sub
 End Class

@@ -103,8 +103,8 @@ Public Class uctrlGraph
         If Me.Visible Then
             If MR310 IsNot Nothing Then
                 lblUnitID.Text = "Modbus Device Address: " & MR310.DeviceAddress
-                Dim T1 As Integer = MR310.EncoderCount
-                Chart1.Titles("Count").Text = T1.ToString
+                Dim Count As Integer = MR310.EncoderCount
+                Chart1.Titles("Count").Text = Count.ToString
             End If
             ' The timer runs whenever the control is visible with a unit set, so the readout
             ' refreshes even when not logging.
@@ -116,7 +116,7 @@ Public Class uctrlGraph
     End Sub
 
 
-    Private Sub TimerRPM_Elapsed(sender As Object, e As EventArgs) Handles TimerGraph.Tick
+    Private Sub TimerGraph_Tick(sender As Object, e As EventArgs) Handles TimerGraph.Tick
         ' A sample is due once Now reaches PointTimer. PointTimer then moves on by SampleInterval
         ' from its own previous value rather than from Now, so sample times do not drift with tick
         ' jitter.
@@ -369,8 +369,8 @@ Public Class uctrlGraph
             ' Empty text sends 0, and other text goes through Val. The count is then read back so
             ' the title shows the device's value.
             MR310.EncoderCount = txtEncoderCount.Text
-            Dim T1 As Integer = MR310.EncoderCount
-            Chart1.Titles("Count").Text = T1.ToString
+            Dim Count As Integer = MR310.EncoderCount
+            Chart1.Titles("Count").Text = Count.ToString
         End If
     End Sub
 
