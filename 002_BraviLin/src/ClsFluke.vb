@@ -198,7 +198,7 @@ Public Class clsFluke
         Get
             Request("QM")
             Dim result As Double
-            Dim returnvalue As Double = Parse(RcvString)
+            Parse(RcvString)
             System.Threading.Thread.Sleep(200)
             ' Forcing overload true makes the loop query at least once. It keeps polling QM until
             ' a non-overload reading arrives, for up to 20 queries or until the meter stops

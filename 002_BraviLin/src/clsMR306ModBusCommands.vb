@@ -8,7 +8,7 @@ Public Class clsMR306ModBusCommands
 
     Private WithEvents WSMBS1 As WSMBSControl
     Private iComPortName As String
-    Private iBaudrate As Integer = CInt(57600)
+    Private iBaudrate As Integer = 57600
     Private Const CRLF As String = Chr(13) & Chr(10)
     Private ReturndDeviceAddress As Byte
     Private Result As Result
@@ -16,12 +16,12 @@ Public Class clsMR306ModBusCommands
     Private LastStatus As Short = 0
     Private AmplitudeLevel As Short
 
-    Private iDeviceAddress As Byte = CType(235, Byte)
+    Private iDeviceAddress As Byte = 235
     Private VersionLevel As Double            ' Major Version (in fraction of 100)
     Private DoEventReport As Boolean
     Private RcvString As String
     Private TimeExpired As String = "Nothing!"
-    Private TrimChars() As Char = {Chr(13), Chr(10), Chr(60), Chr(62), Chr(32)}
+    Private TrimChars() As Char = {Chr(13), Chr(10), "<"c, ">"c, " "c}
     Public OnTimeout As Boolean
     Public ok As Boolean
     Public ReportErrors As Boolean = True
@@ -332,7 +332,7 @@ Public Class clsMR306ModBusCommands
         ' This is the only place that clears Timeout; ComAnalysis sets it on any failed transfer.
         Me.Timeout = False
         '
-        Me.GetSingleRegister(CType(0, Short))
+        Me.GetSingleRegister(MoBs.R000_Status)
         '
         Me.iIsConnected = (Me.Result = WSMBS.Result.SUCCESS)
         ' IsConnected follows Result. If the read was skipped because there is no port or the bus
@@ -966,7 +966,7 @@ Public Class clsMR306ModBusCommands
         Threading.Thread.Sleep(2)      ' needed
         ' The raw value is in hundredths, e.g. 330 returns 3.3. It is taken from Registers(0), so
         ' a failed read returns the last buffer value divided by 100.
-        Return CType(Me.Registers(0), Double) / 100.0
+        Return Me.Registers(0) / 100.0
     End Function
 
     Public ReadOnly Property R330_DACRead(ByVal Channel As String) As String
@@ -1125,7 +1125,7 @@ Public Class clsMR306ModBusCommands
         '  Get Register Value (4 x 16-bit)
         ' ==========================================
         Try
-            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, CUShort(4), Registers)
+            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 4, Registers)
         Catch ex As Exception
             AccessError(ex)
         End Try
@@ -1165,7 +1165,7 @@ Public Class clsMR306ModBusCommands
         '  Get Register Value (2 x 16-bit)
         ' ==========================================
         Try
-            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, CUShort(2), Registers)
+            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 2, Registers)
         Catch ex As Exception
             AccessError(ex)
         End Try
@@ -1196,7 +1196,7 @@ Public Class clsMR306ModBusCommands
         '  Get Register Value
         ' ==========================================
         Try
-            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, CUShort(1), Registers)
+            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 1, Registers)
         Catch ex As Exception
             AccessError(ex)
         End Try
@@ -1228,7 +1228,7 @@ Public Class clsMR306ModBusCommands
         '
         Try
             Me.Result = WSMBS1.WriteMultipleRegisters(Me.DeviceAddress,
-                                             RegAddress, CUShort(1), Me.Registers)
+                                             RegAddress, 1, Me.Registers)
             ' Raised whenever the library call returns, even when the device rejected the write,
             ' and only while EventReport is on.
             ReportRegisterWrite(RegAddress)
@@ -1259,7 +1259,7 @@ Public Class clsMR306ModBusCommands
 
         Try
             Me.Result = WSMBS1.WriteMultipleRegisters(Me.DeviceAddress,
-                                             RegAddress, CUShort(2), Me.Registers)
+                                             RegAddress, 2, Me.Registers)
             ReportRegisterWrite(RegAddress)
         Catch ex As Exception
             AccessError(ex)
@@ -1307,7 +1307,7 @@ Public Class clsMR306ModBusCommands
             ' Me.CoilState is the eight-entry field array. In SendSingleCoil a parameter of the
             ' same name hides it.
             Me.Result = WSMBS1.ReadCoils(Me.DeviceAddress, RegAddress,
-                                 CUShort(1), Me.CoilState)
+                                 1, Me.CoilState)
         Catch ex As Exception
             AccessError(ex)
         End Try
@@ -1435,7 +1435,7 @@ Public Class clsMR306ModBusCommands
 
         NumBytes = Me.WSMBS1.GetTxBuffer(TXbuffer)
         For k = 0 To TXbuffer.Length - 1
-            TmpStr = TmpStr & Hex(TXbuffer(k)).PadLeft(2, CType("0", Char)) & " "
+            TmpStr = TmpStr & Hex(TXbuffer(k)).PadLeft(2, "0"c) & " "
         Next
         Return TmpStr
     End Function
@@ -1451,7 +1451,7 @@ Public Class clsMR306ModBusCommands
 
         NumBytes = Me.WSMBS1.GetRxBuffer(RXbuffer)
         For k = 0 To RXbuffer.Length - 1
-            TmpStr = TmpStr & Hex(RXbuffer(k)).PadLeft(2, CType("0", Char)) & " "
+            TmpStr = TmpStr & Hex(RXbuffer(k)).PadLeft(2, "0"c) & " "
         Next
 
         Return TmpStr
@@ -1508,7 +1508,7 @@ Public Class clsMR306ModBusCommands
             Get
                 ' Shows the address as hex padded to three digits, e.g. 260 gives "&H104" and 64
                 ' gives "&H040". Addresses from &H1000 up get four digits.
-                Return "&H" & Hex(Me.iRegister).PadLeft(3, CType("0", Char))
+                Return "&H" & Hex(Me.iRegister).PadLeft(3, "0"c)
             End Get
         End Property
         '

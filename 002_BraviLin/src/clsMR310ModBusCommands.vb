@@ -161,28 +161,28 @@ Public Class clsMR310ModBusCommands
     ''' </summary>
     Public Function IsUnitReady() As Boolean
 
-        GetSingleRegister(0)
+        GetSingleRegister(ModBus.SysStatus)
         Return (Result = WSMBS.Result.SUCCESS)
 
     End Function
 
     Public Property EncoderCount() As String
         Get
-            GetDoubleRegister(1)
+            GetDoubleRegister(ModBus.GetPosition)
             Return RcvString
 
         End Get
         Set(ByVal value As String)
             ' An empty string is sent as a count of 0.
             If value = "" Then value = "0"
-            SendDoubleRegister(1, Int(Val(value)))
+            SendDoubleRegister(ModBus.GetPosition, Int(Val(value)))
 
         End Set
     End Property
 
     Public ReadOnly Property RPM() As Double
         Get
-            GetDoubleRegister(5)
+            GetDoubleRegister(ModBus.GetRPM)
             Return Val(RcvString)
 
         End Get
@@ -191,24 +191,24 @@ Public Class clsMR310ModBusCommands
 
     Public Property Divider() As String
         Get
-            GetSingleRegister(528)
+            GetSingleRegister(ModBus.QuadDivider)
             Return RcvString
 
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(528, Int(Val(value)))
+            SendSingleRegister(ModBus.QuadDivider, Int(Val(value)))
 
         End Set
     End Property
 
     Public Property VoltMode() As String
         Get
-            GetSingleRegister(512)
+            GetSingleRegister(ModBus.VoltageMode)
             Return RcvString
 
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(512, Int(Val(value)))
+            SendSingleRegister(ModBus.VoltageMode, Int(Val(value)))
 
         End Set
     End Property
@@ -216,108 +216,108 @@ Public Class clsMR310ModBusCommands
 
     Public Property VoltScale() As String
         Get
-            GetDoubleRegister(513)
+            GetDoubleRegister(ModBus.VoltageScale)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendDoubleRegister(513, Int(Val(value)))
+            SendDoubleRegister(ModBus.VoltageScale, Int(Val(value)))
         End Set
     End Property
 
 
     Public Property VoltFilter() As String
         Get
-            GetSingleRegister(515)
+            GetSingleRegister(ModBus.VoltageFilter)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(515, Int(Val(value)))
+            SendSingleRegister(ModBus.VoltageFilter, Int(Val(value)))
         End Set
     End Property
 
     Public Property CurrentMode() As String
         Get
-            GetSingleRegister(516)
+            GetSingleRegister(ModBus.CurrentMode)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(516, Int(Val(value)))
+            SendSingleRegister(ModBus.CurrentMode, Int(Val(value)))
         End Set
     End Property
 
     Public Property CurrentScale() As String
         Get
-            GetDoubleRegister(517)
+            GetDoubleRegister(ModBus.CurrentScale)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendDoubleRegister(517, Int(Val(value)))
+            SendDoubleRegister(ModBus.CurrentScale, Int(Val(value)))
         End Set
     End Property
 
     Public Property CurrentFilter() As String
         Get
-            GetSingleRegister(519)
+            GetSingleRegister(ModBus.CurrentFilter)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(519, Int(Val(value)))
+            SendSingleRegister(ModBus.CurrentFilter, Int(Val(value)))
         End Set
     End Property
 
     Public Property CounterResetMode() As String
         Get
-            GetSingleRegister(520)
+            GetSingleRegister(ModBus.CounterResetMode)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(520, Int(Val(value)))
+            SendSingleRegister(ModBus.CounterResetMode, Int(Val(value)))
         End Set
     End Property
     Public Property CounterPreset() As String
         Get
-            GetDoubleRegister(521)
+            GetDoubleRegister(ModBus.HardwareResValue)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendDoubleRegister(521, Int(Val(value)))
+            SendDoubleRegister(ModBus.HardwareResValue, Int(Val(value)))
         End Set
     End Property
 
     Public Property Direction() As String
         Get
-            GetSingleRegister(523)
+            GetSingleRegister(ModBus.Direction)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(523, Int(Val(value)))
+            SendSingleRegister(ModBus.Direction, Int(Val(value)))
         End Set
     End Property
 
     Public Property QuadMultiplier() As String
         Get
-            GetSingleRegister(529)
+            GetSingleRegister(ModBus.CounterMultiplier)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(529, Int(Val(value)))
+            SendSingleRegister(ModBus.CounterMultiplier, Int(Val(value)))
         End Set
     End Property
     Public Property AutoReset() As String
         Get
-            GetDoubleRegister(530)
+            GetDoubleRegister(ModBus.ResetOnCount)
             Return RcvString
 
         End Get
         Set(ByVal value As String)
-            SendDoubleRegister(530, Int(Val(value)))
+            SendDoubleRegister(ModBus.ResetOnCount, Int(Val(value)))
 
         End Set
     End Property
 
     Public ReadOnly Property SystemStatus() As String
         Get
-            GetSingleRegister(0)
+            GetSingleRegister(ModBus.SysStatus)
             Return RcvString
         End Get
     End Property
@@ -330,7 +330,7 @@ Public Class clsMR310ModBusCommands
 
     Public Property DevAddress() As String
         Get
-            GetSingleRegister(260)
+            GetSingleRegister(ModBus.DeviceAddress)
             Return RcvString
         End Get
         Set(ByVal value As String)
@@ -338,7 +338,7 @@ Public Class clsMR310ModBusCommands
             ' locally, so later requests reach the device at its new address. Reversing the order
             ' would send the write to the new address. CType to Byte throws on text above 255 or
             ' non-numeric text.
-            SendSingleRegister(260, Int(Val(value)))
+            SendSingleRegister(ModBus.DeviceAddress, Int(Val(value)))
             DeviceAddress = CType(value, Byte)
 
         End Set
@@ -360,20 +360,20 @@ Public Class clsMR310ModBusCommands
     End Sub
     Public ReadOnly Property DeviceName() As String
         Get
-            GetTextRegister(1024)
+            GetTextRegister(ModBus.DeviceName)
             Return RcvString
         End Get
     End Property
     Public ReadOnly Property Version() As String
         Get
-            GetTextRegister(1028)
+            GetTextRegister(ModBus.Version)
             Return RcvString
         End Get
     End Property
 
     Public Property SerialNumber() As String
         Get
-            GetDoubleRegister(1032)
+            GetDoubleRegister(ModBus.SerialNumber)
             Return RcvString
         End Get
         Set(ByVal value As String)
@@ -381,7 +381,7 @@ Public Class clsMR310ModBusCommands
             ' Values below 15000, including negatives, are shifted up one byte. Example: 100 is
             ' sent as 25600. Anything 15000 or above is sent as 0.
             If sern < 15000 Then sern = sern * 256 Else sern = 0
-            SendDoubleRegister(1032, sern)
+            SendDoubleRegister(ModBus.SerialNumber, sern)
         End Set
     End Property
 
@@ -391,24 +391,24 @@ Public Class clsMR310ModBusCommands
 
     Public Property Resolution() As String
         Get
-            GetSingleRegister(272)
+            GetSingleRegister(ModBus.EncoderSlits)
             ' Caches the slit count used for EncRPM in EncoderPeriod; a failed read keeps it.
             If Result = WSMBS.Result.SUCCESS Then NumSlits = Registers(0)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(272, Int(Val(value)))
+            SendSingleRegister(ModBus.EncoderSlits, Int(Val(value)))
 
         End Set
     End Property
 
     Public Property CalInterval() As String
         Get
-            GetSingleRegister(273)
+            GetSingleRegister(ModBus.CalInterval)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(273, Int(Val(value)))
+            SendSingleRegister(ModBus.CalInterval, Int(Val(value)))
 
         End Set
     End Property
@@ -491,38 +491,38 @@ Public Class clsMR310ModBusCommands
     Public Property PotMeterC() As String
         Get
             ' 784 + 2 is 786, the same address the enum names EncoderPeriod.
-            GetSingleRegister(784 + 2)
+            GetSingleRegister(ModBus.POTAState + 2)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(784 + 2, Int(Val(value)))
+            SendSingleRegister(ModBus.POTAState + 2, Int(Val(value)))
         End Set
     End Property
     Public Property PotMeterD() As String
         Get
-            GetSingleRegister(784 + 3)
+            GetSingleRegister(ModBus.POTAState + 3)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(784 + 3, Int(Val(value)))
+            SendSingleRegister(ModBus.POTAState + 3, Int(Val(value)))
         End Set
     End Property
     Public Property PotMeterE() As String
         Get
-            GetSingleRegister(784 + 4)
+            GetSingleRegister(ModBus.POTAState + 4)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(784 + 4, Int(Val(value)))
+            SendSingleRegister(ModBus.POTAState + 4, Int(Val(value)))
         End Set
     End Property
     Public Property PotMeterF() As String
         Get
-            GetSingleRegister(784 + 5)
+            GetSingleRegister(ModBus.POTAState + 5)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(784 + 5, Int(Val(value)))
+            SendSingleRegister(ModBus.POTAState + 5, Int(Val(value)))
         End Set
     End Property
 

@@ -101,10 +101,9 @@ Public Class clsMR310ModBusUniversal
                 ' Substring throw, and that is reported as a failed connection. Any other name
                 ' leaves Connected and ConnectionString as they were.
                 If DeviceName.Substring(0, 5) = "MR320" Or DeviceName.Substring(0, 5) = "MR310" Then
-                    Dim T As String = Version.ToString
                     ' VersionLevel is set only when the device name matches; otherwise GetVersion
                     ' keeps its previous value.
-                    VersionLevel = CDbl(T)
+                    VersionLevel = CDbl(Version)
                     Connected = True
                     ok = True
                     Connected = True
@@ -159,7 +158,7 @@ Public Class clsMR310ModBusUniversal
     End Sub
     Public Property SetComDeviceAddress() As Integer
         Get
-            Return CInt(DeviceAddress)
+            Return DeviceAddress
         End Get
         Set(ByVal value As Integer)
             ' Values outside 0..255 are ignored without notice and the old address stays.
@@ -167,25 +166,25 @@ Public Class clsMR310ModBusUniversal
         End Set
     End Property
     Public Function IsUnitReady() As Boolean
-        GetSingleRegister(0)
+        GetSingleRegister(ModBus.R00_Status)
         ' Only whether status register 0 could be read counts; its value is not checked.
         If Result = WSMBS.Result.SUCCESS Then Return True Else Return False
     End Function
     Public Property EncoderCount() As String
         Get
-            GetDoubleRegister(1)
+            GetDoubleRegister(ModBus.R001_Position)
             Return RcvString
         End Get
         Set(ByVal value As String)
             If value = "" Then value = "0"
             ' Empty text is sent as 0. Val stops at the first non-numeric character ("12abc" gives
             ' 12), and Int rounds down, so -2.5 is sent as -3.
-            SendDoubleRegister(1, CInt(Int(Val(value))))
+            SendDoubleRegister(ModBus.R001_Position, CInt(Int(Val(value))))
         End Set
     End Property
     Public ReadOnly Property RPM() As Double
         Get
-            GetDoubleRegister(5)
+            GetDoubleRegister(ModBus.R005_Speed)
             ' The register holds hundredths, so 12345 gives 123.45. After a failed read,
             ' Val("err") is 0, so RPM reads 0.
             Return Val(RcvString) / 100.0
@@ -193,121 +192,121 @@ Public Class clsMR310ModBusUniversal
     End Property
     Public Property Divider() As String
         Get
-            GetSingleRegister(528)
+            GetSingleRegister(ModBus.R210_QuadDivider)
             Return RcvString
         End Get
         Set(ByVal value As String)
             ' In the single-register setters, a value outside -32768..32767 makes CShort raise
             ' OverflowException before anything is sent.
-            SendSingleRegister(528, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R210_QuadDivider, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property VoltMode() As String
         Get
-            GetSingleRegister(512)
+            GetSingleRegister(ModBus.R200_VoltageMode)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(512, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R200_VoltageMode, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property VoltScale() As String
         Get
-            GetDoubleRegister(513)
+            GetDoubleRegister(ModBus.R201_VoltageScale)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendDoubleRegister(513, CInt(Int(Val(value))))
+            SendDoubleRegister(ModBus.R201_VoltageScale, CInt(Int(Val(value))))
         End Set
     End Property
 
     Public Property VoltFilter() As String
         Get
-            GetSingleRegister(515)
+            GetSingleRegister(ModBus.R203_VoltageFilter)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(515, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R203_VoltageFilter, CShort(Int(Val(value))))
         End Set
     End Property
 
     Public Property CurrentMode() As String
         Get
-            GetSingleRegister(516)
+            GetSingleRegister(ModBus.R204_CurrentMode)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(516, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R204_CurrentMode, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property CurrentScale() As String
         Get
-            GetDoubleRegister(517)
+            GetDoubleRegister(ModBus.R205_CurrentScale)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendDoubleRegister(517, CInt(Int(Val(value))))
+            SendDoubleRegister(ModBus.R205_CurrentScale, CInt(Int(Val(value))))
         End Set
     End Property
 
     Public Property CurrentFilter() As String
         Get
-            GetSingleRegister(519)
+            GetSingleRegister(ModBus.R207_CurrentFilter)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(519, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R207_CurrentFilter, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property CounterResetMode() As String
         Get
-            GetSingleRegister(520)
+            GetSingleRegister(ModBus.R208_CounterResetMode)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(520, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R208_CounterResetMode, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property CounterPreset() As String
         Get
-            GetDoubleRegister(521)
+            GetDoubleRegister(ModBus.R209_CounterPresetValue)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendDoubleRegister(521, CInt(Int(Val(value))))
+            SendDoubleRegister(ModBus.R209_CounterPresetValue, CInt(Int(Val(value))))
         End Set
     End Property
     Public Property Direction() As String
         Get
-            GetSingleRegister(523)
+            GetSingleRegister(ModBus.R20B_Direction)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(523, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R20B_Direction, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property QuadMultiplier() As String
         Get
-            GetSingleRegister(529)
+            GetSingleRegister(ModBus.R211_CounterMultiplier)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(529, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R211_CounterMultiplier, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property AutoReset() As String
         Get
-            GetDoubleRegister(530)
+            GetDoubleRegister(ModBus.R212_ResetOnCount)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendDoubleRegister(530, CInt(Int(Val(value))))
+            SendDoubleRegister(ModBus.R212_ResetOnCount, CInt(Int(Val(value))))
         End Set
     End Property
 
     Public ReadOnly Property SystemStatus() As String
         Get
-            GetSingleRegister(0)
+            GetSingleRegister(ModBus.R00_Status)
             Return RcvString
         End Get
     End Property
@@ -319,46 +318,46 @@ Public Class clsMR310ModBusUniversal
     End Property
     Public Property DevAddress() As String
         Get
-            GetSingleRegister(260)
+            GetSingleRegister(ModBus.R104_DeviceAddress)
             Return RcvString
         End Get
         Set(ByVal value As String)
             ' The register is written at the old address first. DeviceAddress changes only
             ' afterwards, so later requests go to the new address. A value CByte cannot convert
             ' throws after the device has already been written.
-            SendSingleRegister(260, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R104_DeviceAddress, CShort(Int(Val(value))))
             DeviceAddress = CByte(value)
         End Set
     End Property
     Public Sub DevReset()
-        SendSingleAction(1, True)
+        SendSingleAction(ModBus.C1_DeviceReset, True)
     End Sub
     Public Sub SaveEEPROM()
-        SendSingleAction(2, True)
+        SendSingleAction(ModBus.C2_SaveEEPROM, True)
     End Sub
     Public Sub RestoreEEPROM()
-        SendSingleAction(3, True)
+        SendSingleAction(ModBus.C3_RestoreFromEEPROM, True)
     End Sub
     Public Sub RestoreFactoyValues()
-        SendSingleAction(4, True)
+        SendSingleAction(ModBus.C4_RestoreFactory, True)
     End Sub
     Public Sub SetRestoreParams()
-        SendSingleAction(5, True)
+        SendSingleAction(ModBus.C5_Save_Gain_Params, True)
     End Sub
     Public Sub ExecRestoreParams()
-        SendSingleAction(6, True)
+        SendSingleAction(ModBus.C6_Restore_Gain_Params, True)
     End Sub
 
     Public ReadOnly Property DeviceName() As String
         Get
-            GetTextRegister(1024)
+            GetTextRegister(ModBus.R400_DeviceName)
             Return RcvString
         End Get
     End Property
 
     Public ReadOnly Property Version() As String
         Get
-            GetTextRegister(1028)
+            GetTextRegister(ModBus.R404_Version)
             Dim T As String = RcvString
 
             Dim v() As String = T.Split("."c)
@@ -370,7 +369,7 @@ Public Class clsMR310ModBusUniversal
     End Property
     Public Property SerialNumber() As String
         Get
-            GetDoubleRegister(1032)
+            GetDoubleRegister(ModBus.R408_SerialNumber)
             Return RcvString
         End Get
         Set(ByVal value As String)
@@ -379,50 +378,50 @@ Public Class clsMR310ModBusUniversal
             ' 15000 or more are sent as 0. The getter returns the raw register value without
             ' dividing back.
             If s < 15000 Then s = s * 256 Else s = 0
-            SendDoubleRegister(1032, s)
+            SendDoubleRegister(ModBus.R408_SerialNumber, s)
         End Set
     End Property
 
 
     Public Sub DeviceReset()
-        SendSingleAction(1, True)
+        SendSingleAction(ModBus.C1_DeviceReset, True)
     End Sub
     Public Property Resolution() As String
         Get
-            GetSingleRegister(272)
+            GetSingleRegister(ModBus.R110_EncoderSlits)
             ' This updates the slit count that EncoderPeriod uses for EncRPM.
             NumSlits = Registers(0)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(272, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R110_EncoderSlits, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property CalInterval() As String
         Get
-            GetSingleRegister(273)
+            GetSingleRegister(ModBus.R111_CalInterval)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(273, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R111_CalInterval, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property DutyCycle() As String
         Get
-            GetSingleRegister(274)
+            GetSingleRegister(ModBus.R112_DutyCycle)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(274, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R112_DutyCycle, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property OpParams() As String
         Get
-            GetSingleRegister(274)
+            GetSingleRegister(ModBus.R112_DutyCycle)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(274, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R112_DutyCycle, CShort(Int(Val(value))))
         End Set
     End Property
     Public ReadOnly Property GetVersion() As Double
@@ -431,83 +430,81 @@ Public Class clsMR310ModBusUniversal
         End Get
     End Property
     Public Function ADCRead(ByVal Channel As String) As String
-        Dim AD As String = CStr(0)
         Dim C As UInt16 = CUShort(Channel)
         ' Channel 0 maps to register 768 (R300_ADCREAD1), and "2" maps to 770.
-        GetSingleRegister(CUShort(768 + C))
+        GetSingleRegister(CUShort(ModBus.R300_ADCREAD1 + C))
         Threading.Thread.Sleep(1)
-        AD = RcvString
-        Return AD
+        Return RcvString
     End Function
     Public ReadOnly Property ChannelA() As String
         Get
-            GetSingleRegister(768)
+            GetSingleRegister(ModBus.R300_ADCREAD1)
             Return RcvString
         End Get
     End Property
     Public ReadOnly Property ChannelB() As String
         Get
-            GetSingleRegister(769)
+            GetSingleRegister(ModBus.R301_ADCREAD2)
             Return RcvString
         End Get
     End Property
     Public Property PotMeterA() As String
         Get
-            GetSingleRegister(784)
+            GetSingleRegister(ModBus.R310_POTGainA)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(784, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R310_POTGainA, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property PotMeterB() As String
         Get
-            GetSingleRegister(785)
+            GetSingleRegister(ModBus.R311_POTGainB)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(785, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R311_POTGainB, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property PotMeterC() As String
         Get
-            GetSingleRegister(786)
+            GetSingleRegister(ModBus.R312_POTDutyCycle)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(786, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R312_POTDutyCycle, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property PotMeterD() As String
         Get
-            GetSingleRegister(787)
+            GetSingleRegister(ModBus.R313_POTPowerA)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(787, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R313_POTPowerA, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property PotMeterE() As String
         Get
-            GetSingleRegister(788)
+            GetSingleRegister(ModBus.R314_POTPowerB)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(788, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R314_POTPowerB, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property PotMeterF() As String
         Get
-            GetSingleRegister(789)
+            GetSingleRegister(ModBus.R315_POTSpare)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(789, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R315_POTSpare, CShort(Int(Val(value))))
         End Set
     End Property
     Public ReadOnly Property EncoderPeriod() As String
         Get
-            GetDoubleRegister(800)
+            GetDoubleRegister(ModBus.R320_EncoderPeriod)
             ' The top byte of the 32-bit value (b3, the high byte of the first register on this
             ' little-endian host) is taken as a divisor. A divisor of zero makes the double
             ' division give an infinite or NaN period rather than raise an exception.
@@ -516,7 +513,7 @@ Public Class clsMR310ModBusUniversal
             ' Because b3 has just been cleared, intCount now holds only the lower 24 bits.
             ' Example: registers &H0400, &H1388 give divisor 4 and count 5000, so EncPeriod = 5000
             ' / 4 * 0.0002 = 0.25, frequency 4000 and, with 360 slits, RPM about 666.67.
-            EncPeriod = (CDbl(RegConv.intCount) / CDbl(divisor)) * 0.0002
+            EncPeriod = RegConv.intCount / divisor * 0.0002
             EncFrequency = CDbl((1000 / EncPeriod).ToString("0.00"))
             ' NumSlits starts at 360 and changes only when Resolution is read, so read Resolution
             ' first to get an RPM that matches the device. A slit count of zero gives an infinite
@@ -527,19 +524,19 @@ Public Class clsMR310ModBusUniversal
     End Property
     Public ReadOnly Property AmplifierA_Output() As String
         Get
-            GetSingleRegister(790)
+            GetSingleRegister(ModBus.R316_AmplifierA)
             Return RcvString
         End Get
     End Property
     Public ReadOnly Property AmplifierB_Output() As String
         Get
-            GetSingleRegister(791)
+            GetSingleRegister(ModBus.R317_AmplifierB)
             Return RcvString
         End Get
     End Property
     Public ReadOnly Property Time_Calibrated() As String
         Get
-            GetSingleRegister(792)
+            GetSingleRegister(ModBus.R318_Time_Cal)
             Return RcvString
         End Get
     End Property
@@ -554,29 +551,29 @@ Public Class clsMR310ModBusUniversal
     End Property
     Public Property VoltageDAC() As String
         Get
-            GetSingleRegister(776)
+            GetSingleRegister(ModBus.R308_VoltageDAC)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(776, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R308_VoltageDAC, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property CurrentDac() As String
         Get
-            GetSingleRegister(777)
+            GetSingleRegister(ModBus.R309_CurrentDAC)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(777, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R309_CurrentDAC, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property OperatingMode() As String
         Get
-            GetSingleRegister(261)
+            GetSingleRegister(ModBus.R105_OperatingMode)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(261, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R105_OperatingMode, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property OpticalSourceA() As Boolean
@@ -601,81 +598,81 @@ Public Class clsMR310ModBusUniversal
 
     Public Property OpticalSourceState() As String
         Get
-            GetSingleRegister(780)
+            GetSingleRegister(ModBus.R30C_SourceState)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(780, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R30C_SourceState, CShort(Int(Val(value))))
         End Set
     End Property
     Public ReadOnly Property PowerReading() As Double()
         Get
-            GetDoubleRegister(802)
+            GetDoubleRegister(ModBus.R322_PowerRead)
             Dim PR(1) As Double
-            PR(0) = CVolt(CStr(CInt(Registers(0))))
-            PR(1) = CVolt(CStr(CInt(Registers(1))))
+            PR(0) = CVolt(CStr(Registers(0)))
+            PR(1) = CVolt(CStr(Registers(1)))
             Return PR
         End Get
     End Property
     Public ReadOnly Property minMaxReadings() As Double()
         Get
-            GetQuadRegister(804)
+            GetQuadRegister(ModBus.R324_MinMaxRead)
             Dim MI(3) As Double
-            MI(0) = CVolt(CStr(CInt(Registers(0))))
-            MI(1) = CVolt(CStr(CInt(Registers(1))))
-            MI(2) = CVolt(CStr(CInt(Registers(2))))
-            MI(3) = CVolt(CStr(CInt(Registers(3))))
+            MI(0) = CVolt(CStr(Registers(0)))
+            MI(1) = CVolt(CStr(Registers(1)))
+            MI(2) = CVolt(CStr(Registers(2)))
+            MI(3) = CVolt(CStr(Registers(3)))
             Return MI
         End Get
     End Property
     Public Property PotMeterDutyCycle() As String
         Get
-            GetSingleRegister(786)
+            GetSingleRegister(ModBus.R312_POTDutyCycle)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(786, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R312_POTDutyCycle, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property PotMeterPowerA() As String
         Get
-            GetSingleRegister(787)
+            GetSingleRegister(ModBus.R313_POTPowerA)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(787, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R313_POTPowerA, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property PotMeterPowerB() As String
         Get
-            GetSingleRegister(788)
+            GetSingleRegister(ModBus.R314_POTPowerB)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(788, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R314_POTPowerB, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property PotMeterSpare() As String
         Get
-            GetSingleRegister(789)
+            GetSingleRegister(ModBus.R315_POTSpare)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(789, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R315_POTSpare, CShort(Int(Val(value))))
         End Set
     End Property
     Public Property OpticalSource() As String
         Get
-            GetSingleRegister(780)
+            GetSingleRegister(ModBus.R30C_SourceState)
             Return RcvString
         End Get
         Set(ByVal value As String)
-            SendSingleRegister(780, CShort(Int(Val(value))))
+            SendSingleRegister(ModBus.R30C_SourceState, CShort(Int(Val(value))))
         End Set
 
     End Property
     Public Function Diagnostics() As String
-        GetDiagnostics(778)
+        GetDiagnostics(ModBus.R30A_Diag_String)
         Return RcvString
     End Function
     Private Sub Request(ByVal S As String)
@@ -690,7 +687,7 @@ Public Class clsMR310ModBusUniversal
     End Sub
     Public Property Baudrate() As Integer
         Get
-            Return CInt(iBaudrate)
+            Return iBaudrate
         End Get
         Set(ByVal value As Integer)
             ' The new rate takes effect only at the next serial Init call.
@@ -699,7 +696,7 @@ Public Class clsMR310ModBusUniversal
     End Property
     Private Function CVolt(ByVal s As String) As Double
         ' The raw count is scaled by 5.1/1024, so 512 gives 2.55.
-        Return (CDbl(Val(s) * 5.1) / 1024.0)
+        Return Val(s) * 5.1 / 1024.0
     End Function
     Public Sub SendCommand(ByVal Id As DataID, ByVal RegAddr As String, ByVal Cmd As String)
         Select Case Id
@@ -711,7 +708,7 @@ Public Class clsMR310ModBusUniversal
             Case DataID.WriteHoldingReg2
                 ' Applies the same ×256 scaling as SerialNumber for register 1032, but without the
                 ' 15000 limit.
-                If Val(RegAddr) = 1032 Then Cmd = (Val(Cmd) * 256.0).ToString
+                If Val(RegAddr) = ModBus.R408_SerialNumber Then Cmd = (Val(Cmd) * 256.0).ToString
                 SendDoubleRegister(CUShort(Val(RegAddr)), CInt(Val(Cmd)))
             Case DataID.WriteHoldingReg4
                 SendQuadRegister(CUShort(Val(RegAddr)), CLng(Val(Cmd)))
@@ -776,7 +773,7 @@ Public Class clsMR310ModBusUniversal
         Dim RegConv(7) As Byte
         Dim RegText(7) As Char
         If IsISOCommand Then
-            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 4, Registers, CByte(1))
+            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 4, Registers, 1)
         Else
             Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 4, Registers)
         End If
@@ -800,7 +797,7 @@ Public Class clsMR310ModBusUniversal
     End Sub
     Private Sub GetDiagnostics(ByVal RegAddress As UInt16)
         If IsISOCommand = True Then
-            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 10, Registers, CByte(1))
+            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 10, Registers, 1)
         Else
             Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 10, Registers)
         End If
@@ -818,7 +815,7 @@ Public Class clsMR310ModBusUniversal
 
     Private Sub GetQuadRegister(ByVal RegAddress As UInt16)
         If IsISOCommand Then
-            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 4, Registers, CByte(1))
+            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 4, Registers, 1)
         Else
             Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 4, Registers)
         End If
@@ -838,7 +835,7 @@ Public Class clsMR310ModBusUniversal
     End Sub
     Private Sub GetDoubleRegister(ByVal RegAddress As UInt16)
         If IsISOCommand = True Then
-            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 2, Registers, CByte(1))
+            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 2, Registers, 1)
         Else
             Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 2, Registers)
         End If
@@ -866,7 +863,7 @@ Public Class clsMR310ModBusUniversal
     End Sub
     Private Sub GetSingleRegister(ByVal RegAddress As UInt16)
         If IsISOCommand Then
-            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 1, Registers, CByte(1))
+            Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 1, Registers, 1)
         Else
             Result = WSMBS1.ReadHoldingRegisters(DeviceAddress, RegAddress, 1, Registers)
         End If
@@ -883,7 +880,7 @@ Public Class clsMR310ModBusUniversal
     Private Sub SendSingleRegister(ByVal RegAddress As UInt16, ByVal value As Int16)
         Registers(0) = value
         If IsISOCommand Then
-            Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 1, Registers, CByte(1))
+            Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 1, Registers, 1)
         Else
             Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 1, Registers)
         End If
@@ -897,7 +894,7 @@ Public Class clsMR310ModBusUniversal
         Registers(0) = RegConv.R0
         Registers(1) = RegConv.R1
         If IsISOCommand Then
-            Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 2, Registers, CByte(1))
+            Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 2, Registers, 1)
         Else
             Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 2, Registers)
         End If
@@ -911,7 +908,7 @@ Public Class clsMR310ModBusUniversal
         Registers(2) = RegConv.RL2
         Registers(3) = RegConv.RL3
         If IsISOCommand Then
-            Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 4, Registers, CByte(1))
+            Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 4, Registers, 1)
         Else
             Result = WSMBS1.WriteMultipleRegisters(DeviceAddress, RegAddress, 4, Registers)
         End If

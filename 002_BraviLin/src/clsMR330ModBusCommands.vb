@@ -486,17 +486,17 @@ Public Class clsMR330ModBusCommands
         ' Reads all registers into the commands list
         For Each objCmd As clsCommands In Commands
             If objCmd.Regs = &H400S And objCmd.Access <> clsCommands.Mode.WrtOnly Then
-                GetTextRegister(objCmd.Regs + 0S)
+                GetTextRegister(objCmd.Regs)
                 objCmd.Value = RcvString
             ElseIf objCmd.Regs = &H404S And objCmd.Access <> clsCommands.Mode.WrtOnly Then
-                GetTextRegister(objCmd.Regs + 0S)
+                GetTextRegister(objCmd.Regs)
                 objCmd.Value = RcvString
             ElseIf objCmd.Access <> clsCommands.Mode.WrtOnly Then
                 If objCmd.RegCount = 1 Then
-                    GetSingleRegister(objCmd.Regs + 0S)
+                    GetSingleRegister(objCmd.Regs)
                     objCmd.Value = RcvString
                 ElseIf objCmd.RegCount = 2 Then
-                    GetDoubleRegister(objCmd.Regs + 0S)
+                    GetDoubleRegister(objCmd.Regs)
                     objCmd.Value = RcvString
                 End If
             End If
@@ -510,7 +510,7 @@ Public Class clsMR330ModBusCommands
         If Cmd.Cmd.StartsWith("FC5") Then
             SendSingleCoil(CUShort(Cmd.Register), True)
         ElseIf Cmd.Access = clsCommands.Mode.ReadWrite Or Cmd.Access = clsCommands.Mode.WrtOnly Then
-            If Cmd.Register < 1024 Then
+            If Cmd.Register < MoBs.R400_DeviceName Then
                 If Cmd.RegCount = 1 Then
                     SendSingleRegister(CShort(Cmd.Register), Cmd.Value)
                 ElseIf Cmd.RegCount = 2 Then

@@ -195,7 +195,7 @@ Public Class clsMR341ModBusCommands
     Private DoEventReport As Boolean
     Private RcvString As String
     Private TimeExpired As String = "Nothing!"
-    Private TrimChars As Char() = New Char() {Chr(CInt(&HD)), Chr(CInt(&HA)), "<", ">", " "}
+    Private TrimChars As Char() = New Char() {Chr(&HD), Chr(&HA), "<", ">", " "}
     Public OnTimeout As Boolean
     Public ok As Boolean
     Private iIsConnected As Boolean
