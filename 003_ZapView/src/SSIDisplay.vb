@@ -74,7 +74,7 @@ Public Class SSIDisplay
     Private Sub SSIDisplay_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         PrepareRefCount()
     End Sub
-    Private Sub SSO_Display_FormClosing(sender As Object,
+    Private Sub SSIDisplay_FormClosing(sender As Object,
          e As FormClosingEventArgs) Handles Me.FormClosing
 
         ' With the main window hidden, closing this form closes the parent too. IsClosing is set
@@ -170,7 +170,7 @@ Public Class SSIDisplay
             Dim sVersion As String = MR330.R404_Version  'Version
             ' Expects at least three dot-separated parts joined without dots, so "1.10.3" becomes
             ' 1103. Fewer parts throw an IndexOutOfRangeException.
-            Dim numbers() As String = sVersion.Split(CChar("."))
+            Dim numbers() As String = sVersion.Split("."c)
             sVersion = numbers(0) & numbers(1)
             sVersion &= numbers(2)
             Version = Convert.ToDouble(sVersion)

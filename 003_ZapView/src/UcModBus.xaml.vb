@@ -50,7 +50,7 @@ Partial Public Class UcModBus
         End If
     End Sub
 
-    Private Sub btnRefresh_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btRefreshList.Click
+    Private Sub btRefreshList_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btRefreshList.Click
         MR330.ReadAll(MR330.ListCommands)
     End Sub
 

@@ -163,14 +163,14 @@ Partial Public Class ucCurentMeter
     ''' <summary>
     ''' Each setting handler recomputes the constant, so the settings can arrive in any order.
     ''' </summary>
-    Private Sub MR330_MaxTurnsChanged(Turns As Integer) Handles MR430.MaxTurnsChanged
+    Private Sub MR430_MaxTurnsChanged(Turns As Integer) Handles MR430.MaxTurnsChanged
 
         MaxTurns = Turns
         PrepareCurrentConstant()
 
     End Sub
 
-    Private Sub MR330_CurrentModeChanged(Mode As Integer) Handles MR430.CurrentModeChanged
+    Private Sub MR430_CurrentModeChanged(Mode As Integer) Handles MR430.CurrentModeChanged
 
         Currentmode = Mode
         PrepareCurrentConstant()
@@ -178,7 +178,7 @@ Partial Public Class ucCurentMeter
 
     End Sub
 
-    Private Sub MR330_CurrentScaleChanged(Scale As Integer) Handles MR430.CurrentScaleChanged
+    Private Sub MR430_CurrentScaleChanged(Scale As Integer) Handles MR430.CurrentScaleChanged
 
         CurrentScale = Scale
         PrepareCurrentConstant()
@@ -186,7 +186,7 @@ Partial Public Class ucCurentMeter
 
     End Sub
 
-    Private Sub MR330_ResolutionChanged(CountResolution As Integer) Handles MR430.ResolutionChanged
+    Private Sub MR430_ResolutionChanged(CountResolution As Integer) Handles MR430.ResolutionChanged
         ' Any value other than 13 selects 13950 counts.
         If CountResolution = 13 Then
             Resolution = 8192 ' assume high resolution

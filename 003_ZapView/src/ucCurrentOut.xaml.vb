@@ -44,7 +44,7 @@ Class ucCurrentOut
     ''' Up and Down are always marked handled, even when no control lies in that direction, so those
     ''' keys never reach the child boxes.
     ''' </summary>
-    Private Sub ucSetpoint_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyDown
+    Private Sub ucCurrentOut_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyDown
         If e.Key = System.Windows.Input.Key.Up Then
             _focusMoveValue = FocusNavigationDirection.Up
             OnPredictFocus()
@@ -130,7 +130,7 @@ Class ucCurrentOut
     ''' GotFocus bubbles up from the child boxes, so every focus move inside the panel re-reads the
     ''' device registers.
     ''' </summary>
-    Private Sub ucSetpoint_GotFocus(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.GotFocus
+    Private Sub ucCurrentOut_GotFocus(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.GotFocus
 
         FillValues()
 

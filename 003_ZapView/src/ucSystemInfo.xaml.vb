@@ -79,7 +79,7 @@ Partial Public Class ucSystemInfo
     ''' PreviewKeyDown tunnels, so this runs before the focused child sees the key; Handled stops a
     ''' text box from also using Up/Down.
     ''' </summary>
-    Private Sub ucSetpoint_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyDown
+    Private Sub ucSystemInfo_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyDown
         If e.Key() = Input.Key.Up Then
             _focusMoveValue = Input.FocusNavigationDirection.Up
             OnPredictFocus()
@@ -230,7 +230,7 @@ Partial Public Class ucSystemInfo
     Private Sub txtRestoreHyst_ReportValue(Value As Integer) Handles txtRestoreHyst.ReportValue
         MR330.R237_Position_Hysteresis = Value
     End Sub
-    Private Sub txtDeviceAddress_ReportValue(Value As Integer) Handles txtDeviceAddr.ReportValue
+    Private Sub txtDeviceAddr_ReportValue(Value As Integer) Handles txtDeviceAddr.ReportValue
         MR330.R104_DevAddress = Value
     End Sub
 

@@ -183,7 +183,7 @@ Partial Public Class ucVoltMeter
 
     End Sub
 
-    Private Sub MR330_MaxTurnsChanged(Turns As Integer) Handles MR430.MaxTurnsChanged
+    Private Sub MR430_MaxTurnsChanged(Turns As Integer) Handles MR430.MaxTurnsChanged
         ' Clamping to 0..12 keeps TotalCount in Integer range, since 2^12 * 13950 = 57,139,200.
         If Turns > 12 Then
             Turns = 12
@@ -199,7 +199,7 @@ Partial Public Class ucVoltMeter
 
     End Sub
 
-    Private Sub MR330_VoltageModeChanged(Mode As Integer) Handles MR430.VoltageModeChanged
+    Private Sub MR430_VoltageModeChanged(Mode As Integer) Handles MR430.VoltageModeChanged
 
         Voltagemode = Mode
         PrepareVoltageConstant()
@@ -207,7 +207,7 @@ Partial Public Class ucVoltMeter
 
     End Sub
 
-    Private Sub MR330_VoltageScaleChanged(Scale As Integer) Handles MR430.VoltageScaleChanged
+    Private Sub MR430_VoltageScaleChanged(Scale As Integer) Handles MR430.VoltageScaleChanged
 
         VoltageScale = Scale
         PrepareVoltageConstant()
@@ -215,7 +215,7 @@ Partial Public Class ucVoltMeter
 
     End Sub
 
-    Private Sub MR330_ResolutionChanged(CountResolution As Integer) Handles MR430.ResolutionChanged
+    Private Sub MR430_ResolutionChanged(CountResolution As Integer) Handles MR430.ResolutionChanged
         ' Any value other than 13 selects 13950 counts.
         If CountResolution = 13 Then
             Resolution = 8192

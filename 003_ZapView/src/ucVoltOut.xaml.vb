@@ -80,7 +80,7 @@ Public Class ucVoltOut
 	  ''' PreviewKeyDown tunnels, so the arrows are caught before the text boxes see them. Marking
 	  ''' them handled keeps the boxes from acting on them. Only Up and Down are mapped.
 	  ''' </summary>
-	  Private Sub ucSetpoint_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles MyBase.PreviewKeyDown
+	  Private Sub ucVoltOut_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles MyBase.PreviewKeyDown
 		  If (e.Key = System.Windows.Input.Key.Up) Then
 			  _focusMoveValue = FocusNavigationDirection.Up
 			  OnPredictFocus()
@@ -151,7 +151,7 @@ Public Class ucVoltOut
 	  ''' GotFocus is routed, so this also runs whenever a field inside gets focus. That re-reads
 	  ''' the registers and resets the setpoint to 0.
 	  ''' </summary>
-	  Private Sub ucSetpoint_GotFocus(sender As Object, e As System.Windows.RoutedEventArgs) Handles MyBase.GotFocus
+	  Private Sub ucVoltOut_GotFocus(sender As Object, e As System.Windows.RoutedEventArgs) Handles MyBase.GotFocus
 		  FillValues()
 		  ShowScale()
 	  End Sub
