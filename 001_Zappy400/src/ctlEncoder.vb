@@ -335,7 +335,7 @@ Partial Public Class ctlEncoder
                     Do
                         s = w.ReadLine
                         If Not s Is Nothing Then
-                            KeyValue = s.Split(CChar("="))
+                            KeyValue = s.Split("="c)
                             ' Only lines with exactly one "=" are applied. Keys are matched
                             ' case-insensitively, and unknown keys are ignored.
                             If KeyValue.Length = 2 Then
